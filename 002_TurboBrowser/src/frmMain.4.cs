@@ -862,7 +862,7 @@ namespace TurboBrowser
 
             if (e.Node.Parent != null)
             {
-                sParentNode2 = e.Node.Parent.Text;
+                sParentNode2 = e.Node.Parent.FullPath;
             }
 
             // record posiiton and status for subsequent refresh of this node

@@ -68,7 +68,7 @@ namespace TurboBrowser
 				sStr += "Category: " + oCFileInfo.FileCategory + "\r";
 
 			if( sFn.ToLower().EndsWith(".jpg")      ||
-				sFn.EndsWith(".bmp")                ||
+				sFn.ToLower().EndsWith(".bmp")      ||
 				sFn.ToLower().EndsWith(".gif")      ||
 				sFn.ToLower().EndsWith(".png")      )
 			{
@@ -178,7 +178,7 @@ namespace TurboBrowser
 			if(bUseBuiltInImgView)
 			{
 				if(     sFn.ToLower().EndsWith(".jpg")      ||
-						sFn.EndsWith(".bmp")                ||
+						sFn.ToLower().EndsWith(".bmp")      ||
 						sFn.ToLower().EndsWith(".gif")      ||
 						sFn.ToLower().EndsWith(".png")      )
 				{

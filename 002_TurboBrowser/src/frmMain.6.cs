@@ -377,8 +377,8 @@ namespace TurboBrowser
 
 			// get the folder size/file count to look for readonly files/folders
 			DirectoryInfo dir = new DirectoryInfo(toolStripStatusLabel2.Text);
-			string sActSize = sGetFileSize(lCalculateDirectorySize(dir, true));
-			toolStripStatusLabel.Text = String.Format("{0} [{1} file(s) in {2} folder(s)]", sActSize, nNumFiles.ToString("#,###"), nNumFolders.ToString("#,###"));
+			sFolderSize = sGetFileSize(lCalculateDirectorySize(dir, true));
+			toolStripStatusLabel.Text = String.Format("{0} [{1} file(s) in {2} folder(s)]", sFolderSize, nNumFiles.ToString("#,###"), nNumFolders.ToString("#,###"));
 			Application.DoEvents();
 
 			// The target is the upper pane folder plus the last segment of the lower path, built
@@ -424,9 +424,12 @@ namespace TurboBrowser
 				catch (Exception ex)
 				{
 					string s = ex.Message;
-					MessageBox.Show(s, "COPY TO LOWER FOLDER ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
+					MessageBox.Show(s, "COPY TO UPPER FOLDER ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 			}
+			this.Text = sProgramName;
+			Flash(0);
+			this.Cursor = Cursors.Default;
 			if (bShowElapsedTime == true)
 			{
 				string sOut = "Copy operation took " + (sw.ElapsedMilliseconds * .001) + " second(s)";
