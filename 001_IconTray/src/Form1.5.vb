@@ -624,7 +624,7 @@ Partial Public Class Form1
         Dim sSWFile As String
         Dim sArgs As String
         If IO.File.Exists(lstWallPapers.Items(CInt(lWallpaperPointer)).ToString) Then
-            sSWFile = sAppPath & "SetWallPaper.exe "
+            sSWFile = sAppPath & "SetWallPaper.exe"
             sArgs = """" & lstWallPapers.Items(CInt(lWallpaperPointer)).ToString & """" & " " & cboResizeMode.Items(cboResizeMode.SelectedIndex).ItemData.ToString
             If Not IO.File.Exists(sSWFile) Then
                 MessageBox.Show("""" & sSWFile & """ does not exist!", "ERROR", MessageBoxButtons.OK)

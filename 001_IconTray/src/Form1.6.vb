@@ -59,7 +59,7 @@ Partial Public Class Form1
             Dim ExecDOS As New System.Diagnostics.ProcessStartInfo()
             ExecDOS.FileName = sEXE
             ExecDOS.Arguments = sArg
-            ExecDOS.WorkingDirectory = "c:\"
+            ExecDOS.WorkingDirectory = Path.GetPathRoot(sEXE)
             Process.Start(ExecDOS)
 
         Catch ex As Exception
@@ -170,9 +170,9 @@ Partial Public Class Form1
 
             Dim sDir As String = FolderBrowserDialog1.SelectedPath
 
-            ' A trailing backslash is needed because paths are built as sDir & Name, for example
+            ' A trailing separator is needed because paths are built as sDir & Name, for example
             ' "C:\Pics" and "a.jpg" give "C:\Pics\a.jpg".
-            If sDir.EndsWith("\") = False Then sDir = sDir + "\"
+            If sDir.EndsWith(Path.DirectorySeparatorChar) = False Then sDir = sDir + Path.DirectorySeparatorChar
             Dim diWallpapers As New IO.DirectoryInfo(FolderBrowserDialog1.SelectedPath)
 
             ' Progress bar
@@ -239,7 +239,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub cboResizeMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cboResizeMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboResizeMode.SelectedIndexChanged
 
         If bIgnored = True Then Exit Sub
         hshAppSettings("Settings_ResizeModeIndex") = cboResizeMode.SelectedIndex
@@ -282,7 +282,7 @@ Partial Public Class Form1
 
         If iAnswer = DialogResult.Yes Then ' Delete selected category ?
 
-            Dim sFilePath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
+            Dim sFilePath As String = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
             If b64bit = True Then sFilePath = sFilePath.Replace("Program Files", "Program Files (x86)")
 
             Try
@@ -327,7 +327,7 @@ Partial Public Class Form1
                 ' every list keeps its items.
                 For j = 0 To lstCategories.Items.Count - 1
 
-                    Dim sFilePath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & lstCategories.Items(j) & ".dat"
+                    Dim sFilePath As String = Application.StartupPath & "\" & lstCategories.Items(j) & ".dat"
                     If b64bit = True Then sFilePath = sFilePath.Replace("Program Files", "Program Files (x86)")
 
                     'delete category listing 
@@ -539,9 +539,9 @@ Partial Public Class Form1
             End
         End If
 
-        ' The index moves on after each slide. lSSIndex must be a valid index into
-        ' lstWallPapers.Items when this is called.
+        ' The index moves on after each slide and wraps to the first after the last.
         lSSIndex += 1
+        If lSSIndex >= lstWallPapers.Items.Count Then lSSIndex = 0
 
     End Sub
 
@@ -623,8 +623,6 @@ Partial Public Class Form1
 
         'COMPARE TO BLANK PASSWORD
         If strDecryptMasterPWD <> "none" Then
-
-            strDecryptMasterPWD = CDSSLIB.DECRYPT(UCase(sLine))
 
             Dim iGetMasterPassword As New frmGetPasword
             iGetMasterPassword.PASSWORD = "MASTER PASSWORD?"
