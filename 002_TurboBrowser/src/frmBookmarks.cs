@@ -195,7 +195,7 @@ namespace TurboBrowser
             this.btnClearAllBookmarks.Name = "btnClearAllBookmarks";
             this.btnClearAllBookmarks.Size = new Size(126, 25);
             this.btnClearAllBookmarks.TabIndex = 5;
-            this.btnClearAllBookmarks.Text = "Clear All Bookmarsk";
+            this.btnClearAllBookmarks.Text = "Clear All Bookmarks";
             this.btnClearAllBookmarks.UseVisualStyleBackColor = true;
             this.btnClearAllBookmarks.Click += new EventHandler(this.btnClearAllBookmarks_Click);
             // 

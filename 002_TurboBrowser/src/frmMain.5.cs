@@ -24,8 +24,8 @@ namespace TurboBrowser
 	{
 		/// <summary>
 		/// Builds the multi-line details text for one file or drive root, one "Label: value" entry
-		/// per line, joined with "\r". Exceptions from reading the ACL, the file times or the
-		/// bitmap reach the caller; only the owner lookup is caught.
+		/// per line, joined with "\r". Exceptions from the file times or the bitmap reach the
+		/// caller; only the ACL and owner lookup is caught.
 		/// </summary>
 		private string sGetFileInfo(string sFn)
 		{
@@ -35,7 +35,6 @@ namespace TurboBrowser
 			string sStr = null;
 
 			FileInfo oFile = new FileInfo(sFn);
-			FileSecurity oSec = oFile.GetAccessControl();
 
 			CFileInfo oCFileInfo = new CFileInfo(sFn);
 
@@ -83,10 +82,11 @@ namespace TurboBrowser
 				oBitmap.Dispose();
 			}
 
-			// GetOwner with NTAccount throws when the owner SID can't be mapped to an account
-			// name; the owner line is then left out and the rest is kept.
+			// GetAccessControl throws where ACLs are unsupported, and GetOwner with NTAccount when
+			// the owner SID can't be mapped to an account name; the owner line is then left out.
 			try
 			{
+				FileSecurity oSec = oFile.GetAccessControl();
 				IdentityReference oCreator = oSec.GetOwner(typeof(NTAccount));
 				sStr += "Identity Reference: " + oCreator.Value + "\r";
 			}

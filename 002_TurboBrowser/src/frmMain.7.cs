@@ -737,13 +737,11 @@ namespace TurboBrowser
     }
     private void ZipFiles(String sFolder, DataGridView dgv, bool bNewFile)
     {
-      // The zipper is looked for only at this fixed path. bCancel tells the caller that nothing
-      // was zipped.
+      // The zipper is looked for only at this fixed path.
       if (!System.IO.File.Exists("C:\\Program Files\\WinZip\\WZZIP.EXE"))
       {
         MessageBox.Show("Missing C:\\Program Files\\WinZip\\WZZIP.EXE!", "WinZip Command Line Support Add-On Required", 
                         MessageBoxButtons.OK, MessageBoxIcon.Warning);
-        bCancel = true;
         return;
       }
       // The list file is relative, so it is written to the current working directory. It holds one
@@ -765,7 +763,7 @@ namespace TurboBrowser
           {
             sTarget = sSourcefile.Substring(0, sSourcefile.LastIndexOf("."));
           }
-          if (toolStripStatusLabel1.Text.EndsWith("\\"))
+          if (sFolder.EndsWith("\\"))
           {
             sSourceFile = sFolder + sSourcefile;
           }
@@ -794,8 +792,7 @@ namespace TurboBrowser
       }
       else
       {
-        // Cancelling the save dialog returns without setting bCancel, so the caller still
-        // refreshes.
+        // Cancelling the save dialog returns, and the caller still refreshes.
         return;
       }
       // When a new archive is requested, any existing file of that name is deleted first.
@@ -817,8 +814,7 @@ namespace TurboBrowser
     {
       SaveSettings();
       ZipFiles(toolStripStatusLabel1.Text, dataGridView1, false);
-      // bCancel is set only when WZZIP.EXE is missing. It is reset here so the next zip starts
-      // clear.
+      // A cancel click left in bCancel is reset here, so the next fill runs.
       if (bCancel)
       {
         bCancel = false;

@@ -17,14 +17,14 @@ namespace TurboBrowser
         {
             // Settings are saved before the zip starts.
             SaveSettings();
-            ZipFiles(toolStripStatusLabel2.Text, dataGridView2, false);
+            ZipFiles(toolStripStatusLabel2.Text, dataGridView2, true);
         }
 
         private void toolStripMenuItem66_Click(object sender, EventArgs e)
         {
             SaveSettings();
             ZipFiles(toolStripStatusLabel2.Text, dataGridView2, false);
-            // The only difference from toolStripMenuItem65_Click is this refresh after zipping.
+            // Unlike toolStripMenuItem65_Click, this adds to an existing zip and refreshes after zipping.
             RefreshBrowser();
         }
 
@@ -111,9 +111,8 @@ namespace TurboBrowser
 
         private void toolStripButton2_Click(object sender, EventArgs e)
         {
-            // This path is relative to the current working directory, unlike MyComputer.bat, which
-            // is resolved from the startup folder.
-            LaunchObject("Recyclebin.bat", null, true);
+            // Like MyComputer.bat, the batch file is looked up beside the program.
+            LaunchObject(Application.StartupPath + @"\Recyclebin.bat", null, true);
         }
 
         private void toolStripButton6_Click(object sender, EventArgs e)
@@ -910,7 +909,7 @@ namespace TurboBrowser
 
         private void toolStripStatusLabel_Click(object sender, EventArgs e)
         {
-            // Sets bCancel; the zip handler also sets it when the command line tool is missing.
+            // Sets bCancel, which the running fill or copy reads.
             bCancel = true;
         }
 
@@ -926,7 +925,7 @@ namespace TurboBrowser
                 MessageBox.Show(@"Missing C:\Program Files\WinZip\WZZIP.EXE!", 
                     "WinZip Command Line Support Add-On Required",
                     MessageBoxButtons.OK, MessageBoxIcon.Warning);
-                bCancel = true; return;
+                return;
             }
 
             // The last path segment becomes the default zip name, so "C:\Data\Reports" offers

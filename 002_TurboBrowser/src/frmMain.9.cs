@@ -19,7 +19,6 @@ namespace TurboBrowser
             if (File.Exists(@"C:\Program Files\WinZip\WZZIP.EXE") == false)
             {
                 MessageBox.Show(@"Missing C:\Program Files\WinZip\WZZIP.EXE!", "WinZip Command Line Support Add-On Required", MessageBoxButtons.OK, MessageBoxIcon.Warning);
-                bCancel = true;
                 return;
             }
 
