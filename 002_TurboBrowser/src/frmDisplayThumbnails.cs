@@ -40,14 +40,14 @@ namespace TurboBrowser
             listView1.Items.Clear();
             imageList1.Images.Clear();
             imageList1.ImageSize = new Size(n, n);
-            foreach (string sFn in Directory.GetFiles(sImageFolder, sFileSpec))
+            foreach (FileInfo oFile in new DirectoryInfo(sImageFolder).GetFiles(sFileSpec))
             {
-                string sExt = Path.GetExtension(sFn).ToLower();
+                string sExt = oFile.Extension.ToLower();
                 if (sExt != ".jpg" && sExt != ".bmp" && sExt != ".gif" && sExt != ".png")
                     continue;
                 // The image is scaled to fit the square, keeping its aspect, and the file is released at once.
                 Bitmap oThumb = new Bitmap(n, n);
-                using (Image oImage = Image.FromFile(sFn))
+                using (Image oImage = Image.FromFile(oFile.FullName))
                 using (Graphics g = Graphics.FromImage(oThumb))
                 {
                     float f = Math.Min((float)n / oImage.Width, (float)n / oImage.Height);
@@ -55,7 +55,7 @@ namespace TurboBrowser
                     g.DrawImage(oImage, (n - w) / 2, (n - h) / 2, w, h);
                 }
                 imageList1.Images.Add(oThumb);
-                listView1.Items.Add(Path.GetFileName(sFn), imageList1.Images.Count - 1).Tag = sFn;
+                listView1.Items.Add(oFile.Name, imageList1.Images.Count - 1).Tag = oFile.FullName;
             }
         }
 
