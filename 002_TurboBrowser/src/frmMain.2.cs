@@ -17,6 +17,7 @@ namespace TurboBrowser
             SetActivePaneColor();    // Method entirely because of this line of code.
 
             // The tree must be filled before ExpandNode1 indexes into its nodes.
+            treeView1.Nodes.Clear();
             fe.CreateTree(treeView1);
             ExpandNode1();
             // The saved tree position could not be read and a new instance is starting, so nothing
@@ -27,9 +28,9 @@ namespace TurboBrowser
             // Exception code
             if (!Directory.Exists(sUpperPaneFolder))
             {
-                // The saved folder is gone, so the pane falls back to the drive root and the
+                // The saved folder is gone, so the pane falls back to the home folder and the
                 // config file is rewritten with that path.
-                sUpperPaneFolder = @"c:\";
+                sUpperPaneFolder = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
                 hshCFGItems["Upper Pane Folder"] = sUpperPaneFolder;
                 frmCDLIBMain.CFGFile_IO(sCFGFileName, hshCFGItems, "write");
                 // Without this, the next start would walk the saved indices back to a tree
@@ -55,7 +56,7 @@ namespace TurboBrowser
                 {
                     // This is the same fallback as for the upper pane, using the lower pane's
                     // config key and nodes file.
-                    sLowerPaneFolder = @"c:\";
+                    sLowerPaneFolder = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
                     hshCFGItems["Lower Pane Folder"] = sLowerPaneFolder;
                     frmCDLIBMain.CFGFile_IO(sCFGFileName, hshCFGItems, "write");
                     File.Delete(sNodes2FileName);

@@ -489,7 +489,7 @@ namespace TurboBrowser
             switch (dataGridView1.Columns[e.ColumnIndex].Name)
             {
                 case "":
-                    e.Value = f.MyIcon;
+                    e.Value = (f.MyIcon == null) ? null : f.MyIcon.ToBitmap();
                     break;
                 case "File Name":
                     e.Value = f.FileName;
@@ -533,7 +533,7 @@ namespace TurboBrowser
             switch (dataGridView2.Columns[e.ColumnIndex].Name)
             {
                 case "":
-                    e.Value = f.MyIcon;
+                    e.Value = (f.MyIcon == null) ? null : f.MyIcon.ToBitmap();
                     break;
                 case "File Name":
                     e.Value = f.FileName;
@@ -613,6 +613,9 @@ namespace TurboBrowser
             hshCFGItems["Show Files In Tree View"] = showFilesInTreeViewToolStripMenuItem.Checked.ToString();
             hshCFGItems["File Spec 1"] = cboFileSpec1.Text;
             hshCFGItems["File Spec 2"] = cboFileSpec2.Text;
+            hshCFGItems["Upper Pane Height"] = splitContainer1.SplitterDistance.ToString();
+            hshCFGItems["Upper Pane Left Pane Width"] = splitContainer2.SplitterDistance.ToString();
+            hshCFGItems["Lower Pane Left Pane Width"] = splitContainer3.SplitterDistance.ToString();
             hshCFGItems["Upper Pane Column 1 width"] = dataGridView1.Columns[0].Width.ToString();
             hshCFGItems["Upper Pane Column 2 width"] = dataGridView1.Columns[1].Width.ToString();
             hshCFGItems["Upper Pane Column 3 width"] = dataGridView1.Columns[2].Width.ToString();
@@ -722,14 +725,6 @@ namespace TurboBrowser
             }
 
             bOnce1 = true;
-            if (toolStripStatusLabel1.Text.Length == 3)
-            {
-                getFolderSizeToolStripMenuItem.Text = "Get Drive Info";
-            }
-            else
-            {
-                getFolderSizeToolStripMenuItem.Text = "Get Folder Size";
-            }
 
             // by adding drive as a node
             // the node.FullPath == C:\node.text
@@ -745,6 +740,14 @@ namespace TurboBrowser
             // The root node's text already ends in a backslash, so "C:\" + '\\' + "Windows" gives
             // "C:\\Windows", which is pruned here to "C:\Windows".
             toolStripStatusLabel1.Text = toolStripStatusLabel1.Text.Replace(":\\\\",":\\"); // prune out C:\\ to C:\
+            if (toolStripStatusLabel1.Text.Length == 3)
+            {
+                getFolderSizeToolStripMenuItem.Text = "Get Drive Info";
+            }
+            else
+            {
+                getFolderSizeToolStripMenuItem.Text = "Get Folder Size";
+            }
             sUpperPaneFolder = toolStripStatusLabel1.Text;
             GetDesktopUpperFolder();
             
@@ -834,15 +837,6 @@ namespace TurboBrowser
             }
             bOnce2 = true;
 
-            if (toolStripStatusLabel2.Text.Length == 3)
-            {
-                getFolderSizeToolStripMenuItem1.Text = "Get Drive Info";
-            }
-            else
-            {
-                getFolderSizeToolStripMenuItem1.Text = "Get Folder Size";
-            }
-
             // by adding drive as a node
             // the node.FullPath == C:\node.text
             if (e.Node.Parent != null)
@@ -856,6 +850,14 @@ namespace TurboBrowser
 
             // as in upper pane, get rid of an extraneous \\
             toolStripStatusLabel2.Text = toolStripStatusLabel2.Text.Replace(":\\\\", ":\\");
+            if (toolStripStatusLabel2.Text.Length == 3)
+            {
+                getFolderSizeToolStripMenuItem1.Text = "Get Drive Info";
+            }
+            else
+            {
+                getFolderSizeToolStripMenuItem1.Text = "Get Folder Size";
+            }
 
             sLowerPaneFolder = toolStripStatusLabel2.Text;
             GetDesktopLowerFolder();

@@ -393,7 +393,7 @@ namespace TurboBrowser
 
     private void toolStripMenuItem40_Click(object sender, EventArgs e)
     {
-      colorDialog1.Color = Color.FromArgb(Convert.ToInt32(sUPBackColor));
+      colorDialog1.Color = Color.FromArgb(Convert.ToInt32(sUPGridLineColor));
       colorDialog1.ShowDialog();
       dataGridView1.GridColor = colorDialog1.Color;
       sUPGridLineColor = Convert.ToString(dataGridView1.GridColor.ToArgb());
@@ -402,7 +402,7 @@ namespace TurboBrowser
 
     private void toolStripMenuItem41_Click(object sender, EventArgs e)
     {
-      colorDialog1.Color = Color.FromArgb(Convert.ToInt32(sLPBackColor));
+      colorDialog1.Color = Color.FromArgb(Convert.ToInt32(sLPGridLineColor));
       colorDialog1.ShowDialog();
       dataGridView2.GridColor = colorDialog1.Color;
       sLPGridLineColor = Convert.ToString(dataGridView2.GridColor.ToArgb());
@@ -415,7 +415,7 @@ namespace TurboBrowser
       TypeConverter convfs = TypeDescriptor.GetConverter(typeof(FontStyle));
       UPCHFontStyle = (FontStyle)convfs.ConvertFromString(sUPCHFontstyle);
       fontDialog1.Color = Color.FromArgb(Convert.ToInt32(sUPCHFontColor));
-      fontDialog1.Font = new Font(sUPFontName, fUPFontSize, UPCHFontStyle, GraphicsUnit.Point);
+      fontDialog1.Font = new Font(sUPCHFontName, fUPCHFontSize, UPCHFontStyle, GraphicsUnit.Point);
       if (fontDialog1.ShowDialog() == DialogResult.OK)
       {
         sUPCHFontName = fontDialog1.Font.Name;
@@ -438,7 +438,7 @@ namespace TurboBrowser
       TypeConverter convfs = TypeDescriptor.GetConverter(typeof(FontStyle));
       LPCHFontStyle = (FontStyle)convfs.ConvertFromString(sLPCHFontstyle);
       fontDialog1.Color = Color.FromArgb(Convert.ToInt32(sLPCHFontColor));
-      fontDialog1.Font = new Font(sLPFontName, fLPFontSize, LPCHFontStyle, GraphicsUnit.Point);
+      fontDialog1.Font = new Font(sLPCHFontName, fLPCHFontSize, LPCHFontStyle, GraphicsUnit.Point);
       if (fontDialog1.ShowDialog() == DialogResult.OK)
       {
         sLPCHFontName = fontDialog1.Font.Name;
@@ -708,7 +708,7 @@ namespace TurboBrowser
         MessageBox.Show('"' + hshCFGItems["Monitored Folder"].ToString() + '"' + " not exists!", "MONITORED FOLDER ERROR!", 
                         MessageBoxButtons.OK, MessageBoxIcon.Warning);
         // The fallback folder is stored for the next call. In this call the watcher stays off.
-        hshCFGItems["Monitored Folder"] = "c:\\";
+        hshCFGItems["Monitored Folder"] = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
       }
       // The filter and handlers are set on every call, including when the folder is missing.
       fwatcher.NotifyFilter = NotifyFilters.FileName | NotifyFilters.DirectoryName |

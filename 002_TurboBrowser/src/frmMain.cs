@@ -214,8 +214,8 @@ namespace TurboBrowser
                 hshCFGItems["Main Top"] = "50";
                 hshCFGItems["Main Width"] = "800";
                 hshCFGItems["Main Height"] = "600";
-                hshCFGItems["Upper Pane Folder"] = "c:\\";
-                hshCFGItems["Lower Pane Folder"] = "c:\\";
+                hshCFGItems["Upper Pane Folder"] = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
+                hshCFGItems["Lower Pane Folder"] = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
                 hshCFGItems["File Spec 1"] = "*.*";
                 hshCFGItems["File Spec 2"] = "*.*";
                 hshCFGItems["Upper Folder Sort Order"] = "1";
@@ -346,7 +346,7 @@ namespace TurboBrowser
 
 			// FontConverter Colum Headers
 			dataGridView1.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sUPCHFontColor));
-			dataGridView1.ColumnHeadersDefaultCellStyle.Font =  new Font(sUPFontName, fUPFontSize, UPFontStyle, System.Drawing.GraphicsUnit.Point);
+			dataGridView1.ColumnHeadersDefaultCellStyle.Font =  new Font(sUPCHFontName, fUPCHFontSize, (System.Drawing.FontStyle) UPConverter.ConvertFromString(sUPCHFontstyle), System.Drawing.GraphicsUnit.Point);
 
 			//Set the Upper Pane TreeView defaults
 			treeView1.Font = dataGridView1.Font;
@@ -405,7 +405,7 @@ namespace TurboBrowser
 
 			// FontConverter Colum Headers
 			dataGridView2.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sLPCHFontColor));
-			dataGridView2.ColumnHeadersDefaultCellStyle.Font =  new Font(sLPFontName, fLPFontSize, LPFontStyle, System.Drawing.GraphicsUnit.Point);
+			dataGridView2.ColumnHeadersDefaultCellStyle.Font =  new Font(sLPCHFontName, fLPCHFontSize, (System.Drawing.FontStyle) LPConverter.ConvertFromString(sLPCHFontstyle), System.Drawing.GraphicsUnit.Point);
 
 			//Set the Lower Pane TreeView defaults
 			treeView2.Font = dataGridView2.Font;
@@ -546,14 +546,14 @@ namespace TurboBrowser
 			catch (Exception ex)
 			{
 				// Only a message starting with "Error reading" leads to a reset. The saved upper
-				// folder goes back to c:\ and Nodes1.txt is deleted before the process exits, so
+				// folder goes back to the home folder and Nodes1.txt is deleted before the process exits, so
 				// the next start, which reads "Upper Pane Folder" during load, does not try the
 				// same folder again. Any other error is shown, and loading goes on with this
 				// watcher off.
 				if(ex.Message.ToString().StartsWith ("Error reading"))
 				{
 					Restart ();
-					hshCFGItems["Upper Pane Folder"] = "c:\\";
+					hshCFGItems["Upper Pane Folder"] = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
 					frmCDLIBMain.CFGFile_IO(sCFGFileName, hshCFGItems, "write");
 					System.IO.File.Delete (sNodes1FileName);
 					Environment.Exit (0);
@@ -573,7 +573,7 @@ namespace TurboBrowser
 				if(ex.Message.ToString().StartsWith ("Error reading"))
 				{
 					Restart ();
-					hshCFGItems["Lower Pane Folder"] = "c:\\";
+					hshCFGItems["Lower Pane Folder"] = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
 					frmCDLIBMain.CFGFile_IO(sCFGFileName, hshCFGItems, "write");
 					System.IO.File.Delete (sNodes2FileName);
 					Environment.Exit (0);
