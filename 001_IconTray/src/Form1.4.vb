@@ -200,7 +200,7 @@ Partial Public Class Form1
         Dim sFItem As String
 
         For Each sFItem In sFolderItems
-            cboTrayIconColors.Items.Add(sFItem.Substring(sFItem.LastIndexOf("\") + 1))
+            cboTrayIconColors.Items.Add(sFItem.Substring(sFItem.LastIndexOf(Path.DirectorySeparatorChar) + 1))
         Next
         If hshAppSettings("Settings_TrayICOColorIndex") = Nothing Then
             cboTrayIconColors.SelectedIndex = 0
