@@ -49,7 +49,7 @@ Partial Class frmGetPasword
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(289, 89)
+        Me.ClientSize = New System.Drawing.Size(289, 100)
         Me.ControlBox = False
         Me.Controls.Add(Me.txtPassword)
         Me.Controls.Add(Me.lblPassword)
