@@ -389,6 +389,7 @@ Partial Public Class Form1
         End With
         Dim i As Int32
         Dim sFile As String
+        bClick = False
         If chkAllowDuplicateWallpapers.Checked Then
             For Each sFile In sFileNames
                 lstWallPapers.Items.Add(sFile)
@@ -406,9 +407,8 @@ Partial Public Class Form1
         UpdateImageList()
         ' The saved pointer may be larger than the list. In that case the last item is selected,
         ' for example pointer 40 with 25 items selects index 24. bClick is held False while the
-        ' selection is set by code.
+        ' list and the selection are set by code.
         lWallpaperPointer = Convert.ToInt32(CStr(hshAppSettings("Settings_WallPaperPointer")), 10)
-        bClick = False
         'we'll place the pointer to the last wallpaper
         If lWallpaperPointer > lstWallPapers.Items.Count - 1 Then
             lstWallPapers.SelectedIndex = lstWallPapers.Items.Count - 1

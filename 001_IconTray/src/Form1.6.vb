@@ -26,8 +26,8 @@ Partial Public Class Form1
         hshAppSettings("Settings_WallPaperInterval") = cboWallpaperInterval.SelectedIndex
 
         ' The timer never waits longer than one minute between ticks; shorter wallpaper intervals
-        ' are used as they are. For example, 300000 (5 minutes) gives 60000 and 30000 gives 30000.
-        If lWPInterval >= 60000 Then
+        ' are used as they are. For example, 300000 (5 minutes) and -1 (Disable) give 60000.
+        If lWPInterval >= 60000 Or lWPInterval < 1 Then
             aTimerDateTime.Interval = 60000
         Else
             aTimerDateTime.Interval = lWPInterval
@@ -185,6 +185,7 @@ Partial Public Class Form1
                 Dim UserImagesFolder As IO.FileInfo
 
                 'find all image files
+                bClick = False
                 For Each UserImagesFolder In diWallpapers.GetFiles
 
                     ' The extension is upper-cased so ".jpg" and ".JPG" both match. Only .JPG,
@@ -212,6 +213,7 @@ Partial Public Class Form1
                     End If
 
                 Next
+                bClick = True
 
                 ProgressBar1.Visible = False
 
@@ -622,7 +624,7 @@ Partial Public Class Form1
         Dim strDecryptMasterPWD As String = CDSSLIB.DECRYPT(sGetMasterPassword)
 
         'COMPARE TO BLANK PASSWORD
-        If strDecryptMasterPWD <> "none" Then
+        If strDecryptMasterPWD <> "none" And strDecryptMasterPWD <> "" Then
 
             Dim iGetMasterPassword As New frmGetPasword
             iGetMasterPassword.PASSWORD = "MASTER PASSWORD?"
@@ -678,9 +680,8 @@ Partial Public Class Form1
                 Dim sMPWD As String = iGetMasterPassword.PASSWORD
 
                 If sMPWD Is Nothing Then
-                    chkPasswordRequired.Checked = True
                     bLoading = True
-                    Exit Sub
+                    chkPasswordRequired.Checked = True
                 Else
                     If sMPWD = strDecryptMasterPWD Then
                         bSetMasterPassword("none")
