@@ -151,6 +151,10 @@ Partial Public Class Form1
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            ' Mono keeps no NotifyIcon in the container it is made with, so the tray icons go here.
+            For Each nfi As NotifyIcon In New NotifyIcon() {nfiMonth, nfiDayOfWeek, nfiDateOfMonth, nfiExplorer, nfiDOS}
+                nfi.Dispose()
+            Next
         End If
         ' Always called, so the base form releases its window handle even when disposing is False.
         MyBase.Dispose(disposing)
