@@ -793,7 +793,7 @@ namespace TurboBrowser
                 }
                 else
                 {
-                    fwatcher1.Path = e.Node.FullPath;
+                    fwatcher1.Path = Path.GetFullPath(e.Node.FullPath);
                 }
             }
             catch (Exception ex)
@@ -904,7 +904,7 @@ namespace TurboBrowser
                     }
                     else
                     {
-                        fwatcher2.Path = e.Node.FullPath;
+                        fwatcher2.Path = Path.GetFullPath(e.Node.FullPath);
                     }
                 }
                 catch (Exception ex)

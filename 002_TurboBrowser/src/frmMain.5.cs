@@ -188,7 +188,7 @@ namespace TurboBrowser
 					{
 						// The bitmap must stay alive while the viewer shows it, so it is disposed
 						// only after ShowDialog returns.
-						Bitmap oBitmap = new Bitmap(sFn);
+						Bitmap oBitmap = new Bitmap(oFile.FullName);
 						frmDisplayImage1.pictureBox1.Image = oBitmap;
 						frmDisplayImage1.label1.Text = sFn          +" [" +
 							oBitmap.Width.ToString() + " x "        +

@@ -540,7 +540,7 @@ namespace TurboBrowser
 			{
 				// The watcher paths come from the status label text, which must already name the
 				// pane folder. Setting Path to a folder that does not exist throws.
-				fwatcher1.Path = toolStripStatusLabel1.Text;
+				fwatcher1.Path = Path.GetFullPath(toolStripStatusLabel1.Text);
 				fwatcher1.EnableRaisingEvents = true;
 			}
 			catch (Exception ex)
@@ -563,7 +563,7 @@ namespace TurboBrowser
 
 			try
 			{
-				fwatcher2.Path = toolStripStatusLabel2.Text;
+				fwatcher2.Path = Path.GetFullPath(toolStripStatusLabel2.Text);
 				fwatcher2.EnableRaisingEvents = true;
 			}
 			catch (Exception ex)
