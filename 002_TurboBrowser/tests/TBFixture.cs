@@ -10,12 +10,13 @@ using Xunit;
 
 namespace TurboBrowser.Tests
 {
-    // Shared by all TurboBrowser tests ([Collection("TB")]): a throwaway registry and stand-in log, and
-    // removal of what the program writes beside Application.StartupPath, before and after the run.
+    // Shared by all TurboBrowser tests ([Collection("TB")]): a throwaway registry, stand-in log and settings
+    // folder for the run, removed afterwards.
     public class TBFixture : IDisposable
     {
         public static readonly string Temp = Path.Combine(Path.GetTempPath(), "tbtests-" + Guid.NewGuid().ToString("N"));
-        static readonly string[] Written = { "TurboBrowser.cfg", "Nodes1.txt", "Nodes2.txt", "test.dat" };
+        public static readonly string Cfg = Path.Combine(Temp, "TurboBrowser.cfg");
+        static readonly string[] Written = { "TurboBrowser.cfg", "Nodes1.txt", "Nodes2.txt" };
 
         public TBFixture()
         {
@@ -28,10 +29,11 @@ namespace TurboBrowser.Tests
             Clean();
         }
 
+        // Removes the settings and saved tree positions, as before a first run.
         public static void Clean()
         {
             foreach (string s in Written)
-                File.Delete(Path.Combine(Application.StartupPath, s));
+                File.Delete(Path.Combine(Temp, s));
         }
 
         public void Dispose()
@@ -95,11 +97,16 @@ namespace TurboBrowser.Tests
             }
         }
 
-        // Starts the main window as Program does (Show runs Load) and lets its first fills finish.
+        // Starts the main window as Program does (Show runs Load) and lets its first fills finish. The program
+        // keeps its settings beside Application.StartupPath, a folder that every test run on the machine shares,
+        // so they are kept in the run's temp folder instead (TBFixture.Cfg, Nodes1.txt, Nodes2.txt).
         public static frmMain Start()
         {
             frmMain.bQuit = false;
             frmMain f = new frmMain();
+            Set(f, "sCFGFileName", TBFixture.Cfg);
+            Set(f, "sNodes1FileName", Path.Combine(TBFixture.Temp, "Nodes1.txt"));
+            Set(f, "sNodes2FileName", Path.Combine(TBFixture.Temp, "Nodes2.txt"));
             f.Show();
             Pump();
             return f;
