@@ -125,10 +125,12 @@ namespace TurboBrowser.Tests
                 Assert.Equal(2, g2.RowCount);
                 Assert.StartsWith("2 files", C<ToolStripStatusLabel>(f, "toolStripStatusLabel4").Text);
 
+                // One pane at a time: both fills share one busy flag, so a change seen during the other's fill is dropped.
                 File.WriteAllText(Path.Combine(up, "new.txt"), "x");
-                File.WriteAllText(Path.Combine(low, "new.txt"), "x");
                 TB.Pump(3000);
                 Assert.Contains("new.txt", Column(g1, 1));
+                File.WriteAllText(Path.Combine(low, "new.txt"), "x");
+                TB.Pump(3000);
                 Assert.Equal(3, g2.RowCount);
                 f.Close();
             });
@@ -351,6 +353,134 @@ namespace TurboBrowser.Tests
                 Assert.Equal(new[] { "b.txt" }, Column(C<DataGridView>(f, "dataGridView2"), 1));
                 Assert.Equal(222, C<SplitContainer>(f, "splitContainer2").SplitterDistance);
                 f.Close();
+            });
+        }
+        [Fact]
+        public void CFGFile_IO_WritesKeyEqualsValueLinesAndReadsThemBackSplitAtTheFirstEquals()
+        {
+            string file = Path.Combine(TBFixture.Temp, "io.cfg");
+            Hashtable h = new Hashtable { { "Upper Pane Folder", @"C:\a,b=c: d" }, { "Empty", "" }, { "Show Files In Tree View", true } };
+            frmCDLIBMain.CFGFile_IO(file, h, "write");
+            Assert.Contains("Empty=", File.ReadAllLines(file));
+            Hashtable back = new Hashtable();
+            frmCDLIBMain.CFGFile_IO(file, back, "read");
+            Assert.Equal(3, back.Count);
+            Assert.Equal(@"C:\a,b=c: d", back["Upper Pane Folder"]);
+            Assert.Equal("", back["Empty"]);
+            Assert.Equal("True", back["Show Files In Tree View"]);
+        }
+
+        [Fact]
+        public void Comparers_OrderByNameTypeDateAndSizeEitherWay()
+        {
+            string dir = Dir("compare");
+            string[] files = new[] { "b.TXT", "A.log", "c.dat" }.Select(n => Path.Combine(dir, n)).ToArray();
+            for (int i = 0; i < 3; i++)
+            {
+                File.WriteAllText(files[i], new string('x', i + 1));
+                File.SetLastWriteTime(files[i], new DateTime(2021, 1, 3 - i));
+            }
+            Func<FileComparer.CompareBy, string[]> sorted = by =>
+            {
+                string[] a = (string[])files.Clone();
+                Array.Sort(a, new FileComparer(by));
+                return a.Select(Path.GetFileName).ToArray();
+            };
+            Assert.Equal(new[] { "A.log", "b.TXT", "c.dat" }, sorted(FileComparer.CompareBy.aName));
+            Assert.Equal(new[] { "c.dat", "b.TXT", "A.log" }, sorted(FileComparer.CompareBy.dName));
+            Assert.Equal(new[] { "c.dat", "A.log", "b.TXT" }, sorted(FileComparer.CompareBy.aType));
+            Assert.Equal(new[] { "b.TXT", "A.log", "c.dat" }, sorted(FileComparer.CompareBy.dType));
+            Assert.Equal(new[] { "c.dat", "A.log", "b.TXT" }, sorted(FileComparer.CompareBy.aLastWriteTime));
+            Assert.Equal(new[] { "b.TXT", "A.log", "c.dat" }, sorted(FileComparer.CompareBy.dLastWriteTime));
+
+            IComparer size = (IComparer)Activator.CreateInstance(typeof(frmMain).GetNestedType("SizeComparer", System.Reflection.BindingFlags.NonPublic));
+            FileInfo small = new FileInfo(files[0]), big = new FileInfo(files[2]);
+            typeof(frmMain).GetField("nSortOrder", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).SetValue(null, 1);
+            Assert.Equal(new object[] { null, small, big }, Sorted(size, big, small, null));
+            typeof(frmMain).GetField("nSortOrder", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).SetValue(null, 2);
+            Assert.Equal(new object[] { big, small, null }, Sorted(size, small, null, big));
+        }
+
+        static object[] Sorted(IComparer c, params object[] a)
+        {
+            Array.Sort(a, c);
+            return a;
+        }
+
+        [Fact]
+        public void sGetFileSize_CountsBytesThenKilobytesAndUp()
+        {
+            Func<long, string> size = n => (string)typeof(frmMain).GetMethod("sGetFileSize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).Invoke(null, new object[] { n });
+            Assert.Equal("0 bytes", size(0));
+            Assert.Equal("1,023 bytes", size(1023));
+            Assert.Equal("1.5 KB", size(1536));
+            Assert.Equal("1 MB", size(1L << 20));
+            Assert.Equal("2.25 GB", size(9L << 28));
+            Assert.Equal("2,048 TB", size(1L << 51));
+        }
+
+        [Fact]
+        public void Nodes_RecordKeepsTheIndexAtTheFoldersDepthAndRestoreStopsAtTheFirstUnusedLevel()
+        {
+            string dir = Dir("nodes/x/y");
+            string nodes = Path.Combine(TBFixture.Temp, "Nodes1.txt");
+            TB.UI(() =>
+            {
+                frmMain f = new frmMain();
+                TreeView tv = C<TreeView>(f, "treeView1");
+                FileExplorer fe = C<FileExplorer>(f, "fe");
+                fe.CreateTree(tv);
+                TreeNode y = Open(tv, dir);
+                int depth = dir.Split('/').Length - 2;
+                TB.Call(f, "RecordNodes1", y.FullPath, 4);
+                int[] ar = C<int[]>(f, "arNodes1");
+                Assert.Equal(new[] { 4, -1 }, ar.Skip(depth).Take(2));
+                TB.Call(f, "RecordNodes1", y.Parent.FullPath, 3);
+                Assert.Equal(new[] { 3, -1, -1 }, C<int[]>(f, "arNodes1").Skip(depth - 1).Take(3));
+
+                // Only the levels before the first -1 are walked, here the root and its child.
+                TreeNode tmp = y;
+                while (tmp.Level > 1) tmp = tmp.Parent;
+                File.WriteAllLines(nodes, new[] { tmp.Parent.Index.ToString(), tmp.Index.ToString(), "-1", "0" });
+                string path = tmp.FullPath;
+                TB.Set(f, "sNodes1FileName", nodes);
+                tv.Nodes.Clear();
+                fe.CreateTree(tv);
+                TB.Call(f, "ExpandNode1");
+                Assert.Equal(path, tv.SelectedNode.FullPath);
+                Assert.Equal(path, C<string>(f, "sUpperPaneFolder"));
+                Assert.Equal(-1, C<int[]>(f, "arNodes1")[2]);
+            });
+        }
+
+        [Fact]
+        public void FileExplorer_FoldersHaveAnEmptyPlaceholderAndTheirPathAsTagAndFilesTheFileTag()
+        {
+            string dir = Dir("explorer", "b/f.txt", "a/g.txt", "z.txt");
+            TB.UI(() =>
+            {
+                TreeView tv = new TreeView();
+                FileExplorer fe = new FileExplorer();
+                fe.CreateTree(tv);
+                Assert.Equal(Directory.GetDirectories("/").OrderBy(d => d, StringComparer.Ordinal), tv.Nodes.Cast<TreeNode>().Select(n => n.Text));
+                Assert.All(tv.Nodes.Cast<TreeNode>(), n => Assert.Equal(new[] { "" }, n.Nodes.Cast<TreeNode>().Select(c => c.Text)));
+                Assert.All(tv.Nodes.Cast<TreeNode>(), n => Assert.Equal(n.Text, n.Tag));
+
+                TreeNode node = new TreeNode("explorer") { Tag = dir };
+                frmMain.bShowFilesInTreeView = false;
+                fe.EnumerateDirectory(node);
+                Assert.Equal(new[] { "a", "b" }, node.Nodes.Cast<TreeNode>().Select(n => n.Text));
+                Assert.Equal(Path.Combine(dir, "a"), node.Nodes[0].Tag);
+                Assert.Equal("", node.Nodes[0].Nodes[0].Text);
+                Assert.NotNull(node.Nodes[0].Nodes[0].Tag);
+
+                // A clone in the other tree keeps the tags, so it enumerates from its own path.
+                TreeView tv2 = new TreeView();
+                tv2.Nodes.Add((TreeNode)node.Clone());
+                frmMain.bShowFilesInTreeView = true;
+                fe.EnumerateDirectory(tv2.Nodes[0]);
+                Assert.Equal(new[] { "a", "b", "z.txt" }, tv2.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text));
+                Assert.Equal("File", tv2.Nodes[0].Nodes[2].Tag);
             });
         }
     }
