@@ -9,8 +9,9 @@ namespace TurboBrowser
 	public partial class frmMain : System.Windows.Forms.Form
 	{
 		/// <summary>
-		/// The bitmap becomes a one-image cursor file with the IconInfo hot spot, so the cursor is
-		/// made without Windows calls.
+		/// Writes the bitmap as a one-image cursor file with the IconInfo hot spot, so the cursor is
+		/// made without Windows calls: 32-bit colour rows, then a 1-bit mask where 1 is transparent,
+		/// both bottom-up. The size is rounded up to whole 32-pixel words, as Mono's reader needs.
 		/// </summary>
 		static Cursor CreateCursor(Bitmap bmp, int xHotSpot, int yHotSpot)
 		{
@@ -19,15 +20,28 @@ namespace TurboBrowser
 			tmp.xHotspot = xHotSpot;
 			tmp.yHotspot = yHotSpot;
 
+			int w = (bmp.Width + 31) / 32 * 32, h = (bmp.Height + 31) / 32 * 32;
 			MemoryStream ms = new MemoryStream();
-			Icon.FromHandle(bmp.GetHicon()).Save(ms);
-			byte[] abCur = ms.ToArray();
-			// Header type 1 is an icon, 2 a cursor, whose entry holds the hot spot where an icon
-			// entry holds planes and bit count.
-			abCur[2] = (byte)(tmp.fIcon ? 1 : 2);
-			BitConverter.GetBytes((ushort)tmp.xHotspot).CopyTo(abCur, 10);
-			BitConverter.GetBytes((ushort)tmp.yHotspot).CopyTo(abCur, 12);
-			return new Cursor(new MemoryStream(abCur));
+			BinaryWriter bw = new BinaryWriter(ms);
+			// File header (type 1 icon, 2 cursor), the entry with the hot spot, the bitmap header.
+			bw.Write((short)0); bw.Write((short)(tmp.fIcon ? 1 : 2)); bw.Write((short)1);
+			bw.Write((byte)w); bw.Write((byte)h); bw.Write((short)0);
+			bw.Write((short)tmp.xHotspot); bw.Write((short)tmp.yHotspot);
+			bw.Write(40 + w * h * 4 + w * h / 8); bw.Write(22);
+			bw.Write(40); bw.Write(w); bw.Write(h * 2); bw.Write((short)1); bw.Write((short)32);
+			bw.Write(0); bw.Write(w * h * 4 + w * h / 8); bw.Write(0); bw.Write(0); bw.Write(0); bw.Write(0);
+			byte[] abMask = new byte[w * h / 8];
+			for (int y = h - 1; y >= 0; y--)
+				for (int x = 0; x < w; x++)
+				{
+					Color c = (x < bmp.Width && y < bmp.Height) ? bmp.GetPixel(x, y) : Color.Transparent;
+					bw.Write(c.ToArgb());
+					if (c.A == 0)
+						abMask[((h - 1 - y) * w + x) / 8] |= (byte)(0x80 >> (x % 8));
+				}
+			bw.Write(abMask);
+			ms.Position = 0;
+			return new Cursor(ms);
 		}
 
 		/// <summary>
