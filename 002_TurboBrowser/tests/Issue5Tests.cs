@@ -278,10 +278,13 @@ namespace TurboBrowser.Tests
                 frmMain f = TB.Start();
                 DataGridView g1 = C<DataGridView>(f, "dataGridView1");
                 lines = g1.GridColor;
+                float seeded = 0;
                 TB.OnModal = m =>
                 {
                     if (m.Text == "Color") C<ColorDialog>(f, "colorDialog1").Color = Color.FromArgb(255, 1, 2, 3);
-                    if (m.Text == "Font") C<FontDialog>(f, "fontDialog1").Font = new Font(FontFamily.GenericSerif, 14);
+                    if (m.Text != "Font") return;
+                    seeded = C<FontDialog>(f, "fontDialog1").Font.Size;
+                    C<FontDialog>(f, "fontDialog1").Font = new Font(FontFamily.GenericSerif, 14);
                 };
                 Menu(f, "upperPaneBackgroundColorToolStripMenuItem");
                 Menu(f, "toolStripMenuItem42");
@@ -289,6 +292,7 @@ namespace TurboBrowser.Tests
                 Menu(f, "toolStripMenuItem40");   // grid lines, left as they were
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3), g1.DefaultCellStyle.BackColor);
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3), C<TreeView>(f, "treeView1").BackColor);
+                Assert.Equal(8, seeded);   // the header font, not the body font (9)
                 Assert.Equal(14, g1.ColumnHeadersDefaultCellStyle.Font.Size);
                 Assert.Equal(lines, g1.GridColor);
                 f.Close();
