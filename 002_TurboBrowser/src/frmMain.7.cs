@@ -30,10 +30,10 @@ namespace TurboBrowser
       {
         return;
       }
-      // The name is taken after the last backslash. For "C:\Tools\app.exe", nBS is 8, the default
+      // The name is taken after the last directory separator. For "C:\Tools\app.exe", nBS is 8, the default
       // link name is "Shortcut to app.exe" and the working directory is "C:\Tools". For a file at
       // a drive root, the working directory becomes "C:" with no backslash.
-      int nBS = sFileName.LastIndexOf("\\");
+      int nBS = sFileName.LastIndexOf(Path.DirectorySeparatorChar);
       String sShortcut = "Shortcut to " + sFileName.Substring(nBS + 1);
       String sLinkName = InputBox("Shortcut name?", sShortcut);
       // A cancelled or empty name aborts, and no shortcut is created.
@@ -90,7 +90,7 @@ namespace TurboBrowser
       {
         return;
       }
-      int nBS = sFileName.LastIndexOf("\\");
+      int nBS = sFileName.LastIndexOf(Path.DirectorySeparatorChar);
       String sShortcut = "Shortcut to " + sFileName.Substring(nBS + 1);
       String sLinkName = InputBox("Shortcut name?", sShortcut);
       if ((sLinkName != null) && (sLinkName != ""))
