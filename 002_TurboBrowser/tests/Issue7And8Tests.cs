@@ -28,6 +28,8 @@ namespace TurboBrowser.Tests
             string here = AppDomain.CurrentDomain.BaseDirectory;
             foreach (string s in Shipped)
                 File.Copy(Path.Combine(here, s), Path.Combine(Beside, s), true);
+            if (Directory.Exists(Path.Combine(Beside, "Bookmarks")))
+                Directory.Delete(Path.Combine(Beside, "Bookmarks"), true);
             Directory.CreateDirectory(Path.Combine(Beside, "Bookmarks"));
             string stubs = Path.GetFullPath(Path.Combine(here, "../../../../../stubs/bin"));
             if (!Environment.GetEnvironmentVariable("PATH").StartsWith(stubs))
@@ -124,6 +126,8 @@ namespace TurboBrowser.Tests
                 Assert.Equal(b, h["Upper Pane Folder"]);
                 Assert.Equal(20, File.ReadAllLines(Path.Combine(Beside, "Bookmarks", "Nodes2.1")).Length);
 
+                // Going to a bookmark (a row click) restarts the program, which the closing instance's SaveSettings
+                // turns into endless Application.Exit calls under Mono, so it is left to a real run here.
                 string[] listed = null;
                 TB.OnModal = m =>
                 {
