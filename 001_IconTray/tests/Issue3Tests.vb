@@ -55,6 +55,8 @@ Public MustInherit Class Issue34Base
         hshAppSettings.Clear()
         Run("InitializeAllSettings")
         f.Show()
+        lstForms.Clear() 'the trial's "days remained." message
+        lstSeen.Clear()
     End Sub
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
