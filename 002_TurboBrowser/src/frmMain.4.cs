@@ -602,7 +602,8 @@ namespace TurboBrowser
             // width columns would throw, so nothing is saved.
             if (bQuit || dataGridView1.Columns.Count == 0)
             {
-                Application.Exit();
+                // Mono raises FormClosing again from Application.Exit: exit only once.
+                if (!bExiting) { bExiting = true; Application.Exit(); }
                 return;
             }
 

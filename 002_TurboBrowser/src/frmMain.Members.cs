@@ -34,7 +34,7 @@ namespace TurboBrowser
 		int nNumFiles, nNumFolders, nFc;
 		string sFolderSize;
 		int nQuadrantNum;
-		bool bShift, bNoDelete;
+		bool bShift, bNoDelete, bExiting;
 		Point _OrigMousePoint;
 		string sDragDropString;
 		string sOldFileName, sFullOldFileName, sFullNewFileName;
