@@ -38,7 +38,7 @@ Partial Public Class Form1
     Private Sub nfiExplorer_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles nfiExplorer.MouseDown
 
         If MenuItem29.Checked = True Then
-            LaunchEXE(Application.StartupPath & "\turbobrowser.exe")
+            LaunchEXE(Path.Combine(Application.StartupPath, "turbobrowser.exe"))
         Else
             LaunchEXE(sWindDir & "\explorer.exe", "/e")
         End If

@@ -161,7 +161,7 @@ Public Class Issue4Tests
         Assert.Equal("True", hshAppSettings("Settings_UseTurboBrowser"))
         Assert.Equal("Turbo Browser", f.nfiExplorer.Text)
         Mouse("nfiExplorer_MouseDown", MouseButtons.Left)
-        Assert.Equal("""" & sDir & "\turbobrowser.exe"" not found!", lstSeen.Last())
+        Assert.Equal("""" & Path.Combine(sDir, "turbobrowser.exe") & """ not found!", lstSeen.Last())
         f.MenuItem29.PerformClick()
         Assert.Equal("Windows Explorer", f.nfiExplorer.Text)
     End Sub
