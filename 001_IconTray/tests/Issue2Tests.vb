@@ -9,10 +9,17 @@ Public Class IconTrayFixture
     Private ReadOnly sShipped() As String = {"Icons", "sysstat-w.bat", "sysstat-s.bat", "icontray.bmp", "icontray.ico"}
     Private ReadOnly sWritten() As String = {"IconTray.cfg", "Categories.dat", "sysstat.txt", "Accounts.dat", "test.dat"}
 
+    'Mono 6.8 ignores MONO_REGISTRY_PATH: the user registry gets one temp folder, emptied at the start of a run
+    'and set before its first use, so every run begins a fresh trial without touching the real one
+    Shared Sub New()
+        Dim sRegistry As String = Path.Combine(Path.GetTempPath(), "IconTray.Tests.registry")
+        If Directory.Exists(sRegistry) Then Directory.Delete(sRegistry, True)
+        GetType(Microsoft.Win32.RegistryKey).Assembly.GetType("Microsoft.Win32.KeyHandler").GetField("user_store", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, sRegistry)
+    End Sub
+
     Public Sub New()
         Directory.CreateDirectory(sTemp)
         Environment.SetEnvironmentVariable("STUBS_LOG", Path.Combine(sTemp, "stubs.log"))
-        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(sTemp, "registry"))
         Dim sBase As String = AppDomain.CurrentDomain.BaseDirectory
         Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(sBase, "../../../../../stubs/bin")) & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
         For Each sFile As String In Directory.GetFiles(sBase, "*", SearchOption.AllDirectories)
