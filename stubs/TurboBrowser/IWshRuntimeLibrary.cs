@@ -1,9 +1,7 @@
-// Stands in for the COM library "Windows Script Host Object Model" (wshom.ocx, IWshRuntimeLibrary) and the
-// "Microsoft Shell Controls and Automation" namespace Shell32; only the members TurboBrowser calls.
+// Stands in for the COM library "Windows Script Host Object Model" (wshom.ocx, IWshRuntimeLibrary); only the
+// members TurboBrowser calls.
 // A shortcut is saved as a plain text file holding its target, description and working folder.
 using System.IO;
-
-namespace Shell32 { }
 
 namespace IWshRuntimeLibrary
 {
