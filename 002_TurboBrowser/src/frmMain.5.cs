@@ -446,7 +446,7 @@ namespace TurboBrowser
 		{
 			// This grid takes files from dataGridView2 (3) or a folder from treeView2 (4); drags
 			// starting in its own pane do nothing. Holding Shift deletes the source after the
-			// copy, turning it into a move, and bNoDelete blocks that delete for files.
+			// copy, turning it into a move, and bNoDelete blocks that delete after an incomplete copy.
 			if(nQuadrantNum == 3)
 			{
 				CopyToUpperFolder();
@@ -458,7 +458,7 @@ namespace TurboBrowser
 			if(nQuadrantNum == 4)
 			{
 				CopyLowerFolderToUpper(true); // recurse into subfolders
-				if(bShift) // from lower to upper
+				if(bShift && !bNoDelete) // from lower to upper
 					DeleteLowerFolder(); // always pane2 here
 
 			}
@@ -481,7 +481,7 @@ namespace TurboBrowser
 			if(nQuadrantNum == 1)
 			{
 				CopyUpperFolderToLower(true); // recurse into subfolders
-				if(bShift) // from upper to lower 
+				if(bShift && !bNoDelete) // from upper to lower 
 					DeleteUpperFolder();
 
 			}
@@ -494,7 +494,7 @@ namespace TurboBrowser
 			if(nQuadrantNum == 4)
 			{
 				CopyLowerFolderToUpper(true);
-				if(bShift)
+				if(bShift && !bNoDelete)
 					DeleteLowerFolder();
 			}
 			
@@ -505,7 +505,7 @@ namespace TurboBrowser
 			if(nQuadrantNum == 1)
 			{
 				CopyUpperFolderToLower(true);
-				if(bShift)
+				if(bShift && !bNoDelete)
 					DeleteUpperFolder();
 			}
 		}

@@ -260,6 +260,7 @@ namespace TurboBrowser
 			}
 			// Yes copies with overwrite, No copies without it, and Cancel skips the copy but still
 			// restores the title and cursor below.
+			bNoDelete = true; // a move deletes the source only after a complete copy
 			DialogResult dr = MessageBox.Show("Overwrite read-only files?", "WARNING!", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
 			if (dr != DialogResult.Cancel)
 			{
@@ -270,9 +271,9 @@ namespace TurboBrowser
 					toolStripProgressBar2.Maximum = nNumFiles;
 					nFc = 0;
 					if (dr == DialogResult.Yes)
-						CopyDirectory(toolStripStatusLabel1.Text, sD, true, bRecursive);
+						bNoDelete = !CopyDirectory(toolStripStatusLabel1.Text, sD, true, bRecursive);
 					if (dr == DialogResult.No)
-						CopyDirectory(toolStripStatusLabel1.Text, sD, false, bRecursive);
+						bNoDelete = !CopyDirectory(toolStripStatusLabel1.Text, sD, false, bRecursive);
 
 					Flash(1);
 					nFc = 0;
@@ -398,6 +399,7 @@ namespace TurboBrowser
 				sw.Reset();
 				sw.Start();
 			}
+			bNoDelete = true; // a move deletes the source only after a complete copy
 			DialogResult dr = MessageBox.Show("Overwrite read-only files?", "WARNING!", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
 			if (dr != DialogResult.Cancel)
 			{
@@ -406,9 +408,9 @@ namespace TurboBrowser
 				toolStripProgressBar2.Maximum = nNumFiles;
 				nFc = 0;
 				if (dr == DialogResult.Yes)
-					CopyDirectory(toolStripStatusLabel2.Text, sD, true, bRecursive);
+					bNoDelete = !CopyDirectory(toolStripStatusLabel2.Text, sD, true, bRecursive);
 				if (dr == DialogResult.No)
-					CopyDirectory(toolStripStatusLabel2.Text, sD, false, bRecursive);
+					bNoDelete = !CopyDirectory(toolStripStatusLabel2.Text, sD, false, bRecursive);
 
 				try
 				{

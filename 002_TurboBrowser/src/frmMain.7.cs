@@ -527,17 +527,17 @@ namespace TurboBrowser
     private void toolStripMenuItem48_Click(object sender, EventArgs e)
     {
       SaveSettings();
-      // The upper folder is copied to the lower pane first, and the delete runs only afterwards.
+      // The upper folder is copied to the lower pane first, and the delete runs only after a complete copy.
       CopyUpperFolderToLower(true);
-      DeleteUpperFolder();
+      if (!bNoDelete) DeleteUpperFolder();
     }
 
     private void toolStripMenuItem49_Click(object sender, EventArgs e)
     {
       SaveSettings();
-      // The lower folder is copied to the upper pane first, and the delete runs only afterwards.
+      // The lower folder is copied to the upper pane first, and the delete runs only after a complete copy.
       CopyLowerFolderToUpper(true);
-      DeleteLowerFolder();
+      if (!bNoDelete) DeleteLowerFolder();
     }
     private void toolStripButton3_Click(object sender, EventArgs e)
     {

@@ -365,8 +365,13 @@ namespace TurboBrowser.Tests
                 Click(f, "treeView2", m);
                 TB.Set(f, "nQuadrantNum", 1);
                 TB.Set(f, "bShift", true);
+                var drop = new DragEventArgs(new DataObject("x"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy);
+                Answer("", DialogResult.Cancel);
+                TB.Raise(TB.Get<TreeView>(f, "treeView2"), "OnDragDrop", drop);
+                TB.Pump();
+                Assert.True(Directory.Exists(src)); // a cancelled copy deletes nothing
                 Answer("", DialogResult.Yes);
-                TB.Raise(TB.Get<TreeView>(f, "treeView2"), "OnDragDrop", new DragEventArgs(new DataObject("x"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
+                TB.Raise(TB.Get<TreeView>(f, "treeView2"), "OnDragDrop", drop);
                 TB.Pump();
                 Assert.False(Directory.Exists(src));
                 f.Close();
