@@ -161,7 +161,7 @@ Partial Public Class Form1
             .Items.Add(New Mylist("Every 18 Hours", 64800000))
             .Items.Add(New Mylist("Once A Day", 86400000))
 
-            If hshAppSettings("Settings_WallPaperInterval") = Nothing Then
+            If hshAppSettings("Settings_WallPaperInterval") Is Nothing Then
                 .SelectedIndex = 12
             Else
                 .SelectedIndex = Convert.ToInt32(hshAppSettings("Settings_WallPaperInterval"))
@@ -276,7 +276,7 @@ Partial Public Class Form1
         End If
 
         If hshAppSettings("Settings_WallPaperInterval") <> 0 Then
-            If lWCSeconds > (0.001 * lWPInterval) Then
+            If lWCSeconds >= (0.001 * lWPInterval) Then
                 If hshAppSettings("Settings_WallPaperInterval") <> 1 Then
                     TimerSetWallPaper()
                 End If

@@ -166,7 +166,7 @@ Partial Public Class Form1
         If cboDay.SelectedIndex = cboMonth.SelectedIndex Then
             bIgnored = True
             cboDay.SelectedIndex = nLastIndex
-            hshAppSettings("Settings_MonthPosition") = cboMonth.SelectedIndex
+            hshAppSettings("Settings_DayOfWeekPosition") = cboDay.SelectedIndex
         End If
         If cboDate.SelectedIndex = cboMonth.SelectedIndex Then
             bIgnored = True

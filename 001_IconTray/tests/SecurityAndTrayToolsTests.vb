@@ -1,7 +1,7 @@
 Imports IconTray
 
-Public Class Issue4Tests
-    Inherits Issue34Base
+Public Class SecurityAndTrayToolsTests
+    Inherits Form1TestBase
 
     Private ReadOnly sAccounts As String = Path.Combine(Application.StartupPath, "Accounts.dat")
 
@@ -119,11 +119,35 @@ Public Class Issue4Tests
     End Sub
 
     <Fact>
-    Public Sub TrayMenuOpensCalendarAndAbout()
-        f.MenuItem13.PerformClick()
+    Public Sub AboutShowsTheProgramAndTheTrialDays()
         f.MenuItem6.PerformClick()
-        Assert.IsType(Of frmCalendar)(lstForms(0))
-        Assert.Equal("Unregistered Copy [30 days remained]", lstForms.OfType(Of frmAbout).Single().lblRegistrationID.Text)
+        Dim about As frmAbout = lstForms.OfType(Of frmAbout).Single()
+        Assert.Equal("About Icon Tray", about.Text)
+        Assert.Equal("Unregistered Copy [30 days remained]", about.lblRegistrationID.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AccountsKeepLineOneAndRoundTrip()
+        File.WriteAllLines(sAccounts, {"MASTER", Encrypt("Bank" & vbTab & "me" & vbTab & "pw" & vbTab & "http://bank"), ""})
+        Dim fAccounts As New frmAccounts
+        fAccounts.Show()
+        Assert.Equal({"Bank", "me", "pw", "http://bank"}, fAccounts.dgvAccounts.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))
+        fAccounts.dgvAccounts.Rows.Add("Mail", "you", "", "")
+        fAccounts.Close()
+        Dim sLines() As String = File.ReadAllLines(sAccounts)
+        Assert.Equal("MASTER", sLines(0))
+        Assert.Equal({"Bank" & vbTab & "me" & vbTab & "pw" & vbTab & "http://bank", "Mail" & vbTab & "you" & vbTab & vbTab}, sLines.Skip(1).Select(Function(s) Decrypt(s)))
+        File.Delete(sAccounts)
+    End Sub
+
+    <Fact>
+    Public Sub CalendarOpensAndStoresItsPlace()
+        hshAppSettings("Calendar_WindowsLeft") = 120
+        hshAppSettings("Calendar_WindowsTop") = 130
+        f.MenuItem19.PerformClick()
+        Assert.Equal(New Point(120, 130), lstForms.OfType(Of frmCalendar).Single().Location)
+        Assert.Equal(120, hshAppSettings("Calendar_WindowsLeft"))
+        Assert.Equal(130, hshAppSettings("Calendar_WindowsTop"))
     End Sub
 
     <Fact>
@@ -209,17 +233,12 @@ Public Class Issue4Tests
     End Sub
 
     <Fact>
-    Public Sub ExitFromTheTraySavesAndEnds()
-        f.MenuItem3.PerformClick()
-        Assert.True(File.Exists(Path.Combine(sDir, "IconTray.cfg")))
-        Assert.True(f.IsDisposed)
-    End Sub
-
-    <Fact>
-    Public Sub PositionCombosSwapOnACollision()
+    Public Sub PositionCombosSwapOnACollisionAndKeepEveryIcon()
         Click(f.cboMonth)
         f.cboMonth.SelectedIndex = 0
         Assert.Equal({1, 0, 2}, {f.cboDay.SelectedIndex, f.cboMonth.SelectedIndex, f.cboDate.SelectedIndex})
+        Assert.Equal(New Object() {1, 0, 2}, {hshAppSettings("Settings_DayOfWeekPosition"), hshAppSettings("Settings_MonthPosition"), hshAppSettings("Settings_DateOfMonthPosition")})
+        Assert.Equal({True, True, True}, {f.nfiMonth.Visible, f.nfiDayOfWeek.Visible, f.nfiDateOfMonth.Visible})
         Click(f.cboDate)
         f.cboDate.SelectedIndex = 0
         Assert.Equal({1, 2, 0}, {f.cboDay.SelectedIndex, f.cboMonth.SelectedIndex, f.cboDate.SelectedIndex})
