@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace TurboBrowser
@@ -15,9 +16,9 @@ namespace TurboBrowser
 		{
 			string[] asRoots = Environment.GetLogicalDrives();
 			// The code joins Parent.FullPath + "\" + Text, and a root "/" would give "//x", a UNC
-			// path to Mono, so where "/" is the only drive its top-level folders are the roots.
-			if (asRoots.Length == 1 && asRoots[0] == "/")
-				asRoots = Directory.GetDirectories("/");
+			// path to Mono, so where "/" is a drive its top-level folders take its place.
+			if (Array.IndexOf(asRoots, "/") >= 0)
+				asRoots = asRoots.Where(s => s != "/").Concat(Directory.GetDirectories("/")).ToArray();
 			Array.Sort(asRoots, StringComparer.Ordinal);
 			foreach (string sRoot in asRoots)
 				AddFolder(tv.Nodes, sRoot, sRoot);

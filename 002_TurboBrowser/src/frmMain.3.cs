@@ -309,8 +309,8 @@ namespace TurboBrowser
             {
                 // Any failure gets here: a line that is not an integer, too many lines, or an
                 // index that no longer exists at some depth of treeView2. The saved list is
-                // deleted first so the new instance does not fail on the same file. bQuit is set
-                // instead of exiting here, and arNodes2 keeps its previous value on this path.
+                // deleted first so the new instance does not fail on the same file. This one exits
+                // as ExpandNode1's catch does, and arNodes2 keeps its previous value on this path.
                 File.Delete(sNodes2FileName);
                 var proc = new Process
                 {
@@ -318,6 +318,7 @@ namespace TurboBrowser
                     EnableRaisingEvents = true
                 };
                 proc.Start();
+                Application.Exit();
                 bQuit = true;
                 return;
            }
@@ -406,6 +407,7 @@ namespace TurboBrowser
 
                 if (bCancel)
                 {
+                    bCancel = bRecursiveCall = false;
                     return;
                 }
 
@@ -554,6 +556,7 @@ namespace TurboBrowser
 
                             if (bCancel)
                             {
+                                bCancel = bRecursiveCall = false;
                                 toolStripStatusLabel.Text = "Operation canceled!";
                                 toolStripProgressBar2.Visible = false;
                                 Cursor = Cursors.Default;
@@ -642,6 +645,7 @@ namespace TurboBrowser
                                     Application.DoEvents();
                                     if (bCancel)
                                     {
+                                        bCancel = bRecursiveCall = false;
                                         toolStripProgressBar2.Visible = false;
                                         Cursor = Cursors.Default;
                                         return;

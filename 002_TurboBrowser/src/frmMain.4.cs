@@ -105,6 +105,7 @@ namespace TurboBrowser
                 // Checked after the rows are cleared, so a cancel leaves the grid empty.
                 if (bCancel)
                 {
+                    bCancel = bRecursiveCall = false;
                     return;
                 }
 
@@ -257,6 +258,7 @@ namespace TurboBrowser
                             Application.DoEvents();
                             if (bCancel)
                             {
+                                bCancel = bRecursiveCall = false;
                                 toolStripStatusLabel.Text = "Operation canceled!";
                                 toolStripProgressBar2.Visible = false;
                                 this.Cursor = Cursors.Default;
@@ -334,6 +336,7 @@ namespace TurboBrowser
                                     Application.DoEvents();
                                     if (bCancel)
                                     {
+                                        bCancel = bRecursiveCall = false;
                                         toolStripProgressBar2.Visible = false;
                                         this.Cursor = Cursors.Default;
                                         return;

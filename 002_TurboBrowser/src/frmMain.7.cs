@@ -262,8 +262,9 @@ namespace TurboBrowser
       nProc.StartInfo.FileName = "net.exe";
       // Any double quotes are stripped from the path so it cannot close the quoted argument early,
       // and a null path becomes an empty quoted string. For example, drive "Z:" and path
-      // \\srv\share give: use Z: "\\srv\share" /PERSISTENT:YES /Y
-      String sArgs = "use " + sMappedDrive + " \"" + (sMappedPath ?? "").Replace("\"", "") + "\"";
+      // \\srv\share give: use Z: "\\srv\share" /PERSISTENT:YES /Y. Off Windows the argument string is
+      // parsed the shell's way, where a backslash escapes the next, so each backslash is doubled there.
+      String sArgs = "use " + sMappedDrive + " \"" + (sMappedPath ?? "").Replace("\"", "").Replace("\\", Path.DirectorySeparatorChar == '\\' ? "\\" : "\\\\") + "\"";
       if (bPersistent)
       {
         sArgs += " /PERSISTENT:YES";
@@ -358,6 +359,7 @@ namespace TurboBrowser
         sUPFontColor = Convert.ToString(fontDialog1.Color.ToArgb());
         dataGridView1.DefaultCellStyle.ForeColor = Color.FromArgb(Convert.ToInt32(sUPFontColor));
         dataGridView1.Font = new Font(sUPFontName, fUPFontSize, UPFontStyle, GraphicsUnit.Point);
+        dataGridView1.DefaultCellStyle.Font = dataGridView1.Font;
         treeView1.Font = dataGridView1.Font;
         treeView1.ForeColor = dataGridView1.DefaultCellStyle.ForeColor;
         hshCFGItems["Upper Pane Font Name"] = sUPFontName;
@@ -382,6 +384,7 @@ namespace TurboBrowser
         sLPFontColor = Convert.ToString(fontDialog1.Color.ToArgb());
         dataGridView2.DefaultCellStyle.ForeColor = Color.FromArgb(Convert.ToInt32(sLPFontColor));
         dataGridView2.Font = new Font(sLPFontName, fLPFontSize, LPFontStyle, GraphicsUnit.Point);
+        dataGridView2.DefaultCellStyle.Font = dataGridView2.Font;
         treeView2.Font = dataGridView2.Font;
         treeView2.ForeColor = dataGridView2.DefaultCellStyle.ForeColor;
         hshCFGItems["Lower Pane Font Name"] = sLPFontName;
@@ -516,6 +519,8 @@ namespace TurboBrowser
         }
         else
         {
+          // The lower tree is cloned from the upper one, so that is rebuilt first.
+          RefreshTreeView1();
           RefreshTreeView2();
         }
       }
@@ -587,7 +592,7 @@ namespace TurboBrowser
     {
       System.Diagnostics.Process nProc = new System.Diagnostics.Process();
       nProc.StartInfo.FileName = Application.StartupPath + "\\WinHLP32.exe";
-      nProc.StartInfo.Arguments = Application.StartupPath + "\\TURBOBROWSER.HLP";
+      nProc.StartInfo.Arguments = Path.Combine(Application.StartupPath, "TURBOBROWSER.HLP");
       nProc.EnableRaisingEvents = true;
       try
       {

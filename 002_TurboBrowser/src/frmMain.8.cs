@@ -851,6 +851,8 @@ namespace TurboBrowser
         {
             frmBookmarks dlg = new frmBookmarks();
             dlg.ShowDialog();
+            // Going to a bookmark started a new instance and set bQuit: this one closes.
+            if (bQuit) Close();
         }
 
         // ProcessDirectory1 collects the files in dir that match sFileSpec, sorted by size

@@ -38,7 +38,7 @@ namespace TurboBrowser
 		Point _OrigMousePoint;
 		string sDragDropString;
 		string sOldFileName, sFullOldFileName, sFullNewFileName;
-		// The registration code is not part of this source, so no input can match it.
+		// No registration code is held here: REGCODE matches no input, so every copy stays in its trial.
 		static readonly string REGCODE = null;
 		IWshRuntimeLibrary.WshShell WshShell;
 

@@ -343,6 +343,7 @@ namespace TurboBrowser
 			// Italic". An unknown name throws.
 			UPFontStyle = (System.Drawing.FontStyle) UPConverter.ConvertFromString(sUPFontstyle);
 			dataGridView1.Font = new Font(sUPFontName, fUPFontSize, UPFontStyle, System.Drawing.GraphicsUnit.Point);	
+			dataGridView1.DefaultCellStyle.Font = dataGridView1.Font;
 
 			// FontConverter Colum Headers
 			dataGridView1.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sUPCHFontColor));
@@ -402,6 +403,7 @@ namespace TurboBrowser
 			System.ComponentModel.TypeConverter LPConverter = System.ComponentModel.TypeDescriptor.GetConverter(typeof(FontStyle));
 			LPFontStyle = (System.Drawing.FontStyle) LPConverter.ConvertFromString(sLPFontstyle);
 			dataGridView2.Font = new Font(sLPFontName, fLPFontSize, LPFontStyle, System.Drawing.GraphicsUnit.Point);	
+			dataGridView2.DefaultCellStyle.Font = dataGridView2.Font;
 
 			// FontConverter Colum Headers
 			dataGridView2.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sLPCHFontColor));
