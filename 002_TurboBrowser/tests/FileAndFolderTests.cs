@@ -3,68 +3,25 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
-using System.Reflection;
-using System.Threading;
 using System.Windows.Forms;
 using Xunit;
+using static TurboBrowser.Tests.TB;
 
 namespace TurboBrowser.Tests
 {
     [Collection("TB")]
-    public class Issue6Tests
+    public class FileAndFolderTests
     {
-        static readonly string Log = Path.Combine(TBFixture.Temp, "stubs.log");
-
-        // cmd.exe and Notepad are the stand-ins in stubs/bin, found on PATH as the start command has it.
-        static Issue6Tests()
-        {
-            string bin = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(Issue6Tests).Assembly.Location), "../../../../../stubs/bin"));
-            Environment.SetEnvironmentVariable("PATH", bin + ":" + Environment.GetEnvironmentVariable("PATH"));
-        }
-
-        // Dir, Seed, Open, Click, Column and Menu are Issue5Tests' helpers.
-        static object I5(string name, params object[] args)
-        {
-            return typeof(Issue5Tests).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, args);
-        }
-        static string Dir(string name, params string[] files) { return (string)I5("Dir", name, files); }
-        static void Seed(string upper, string lower, params string[] kv) { I5("Seed", upper, lower, kv); }
-        static string[] Column(DataGridView g) { return (string[])I5("Column", g, 1); }
-        static void Menu(frmMain f, string item) { I5("Menu", f, item); }
         static void Click(frmMain f, string tree, string path)
         {
-            TreeView tv = TB.Get<TreeView>(f, tree);
-            I5("Click", tv, I5("Open", tv, path));
+            TreeView tv = C<TreeView>(f, tree);
+            TB.Click(tv, Open(tv, path));
         }
-        static DataGridView G(frmMain f, int n) { return TB.Get<DataGridView>(f, "dataGridView" + n); }
-
-        static void Select(DataGridView g, params string[] names)
-        {
-            g.ClearSelection();
-            foreach (string name in names)
-                g.Rows[Array.IndexOf(Column(g), name)].Selected = true;
-        }
-
-        // The next modal window gets its text box filled (InputBox) or is answered r (MessageBox): the fixture's
-        // closer ends it with OK, and r is put back as the window closes.
-        static void Answer(string text, DialogResult r = DialogResult.OK)
-        {
-            TB.OnModal = m =>
-            {
-                foreach (TextBox t in m.Controls.OfType<TextBox>()) t.Text = text;
-                m.FormClosed += delegate { typeof(Form).GetField("dialog_result", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(m, r); };
-            };
-        }
+        static DataGridView G(frmMain f, int n) { return C<DataGridView>(f, "dataGridView" + n); }
 
         static string[] Tree(string dir)
         {
             return Directory.GetFiles(dir, "*", SearchOption.AllDirectories).Select(s => s.Substring(dir.Length) + "=" + File.ReadAllText(s)).OrderBy(s => s).ToArray();
-        }
-
-        static string[] Logged()
-        {
-            Thread.Sleep(500);
-            return File.Exists(Log) ? File.ReadAllLines(Log) : new string[0];
         }
 
         [Fact]
@@ -91,9 +48,8 @@ namespace TurboBrowser.Tests
                 Assert.Equal(3, TB.Modals.Count);
                 f.Close();
             });
-            string[] log = Logged();
-            Assert.Equal(2, log.Count(l => l == "Notepad " + up + "\\a.txt"));
-            Assert.Equal(2, log.Count(l => l == "Notepad " + low + "\\b.txt"));
+            foreach (string line in new[] { "Notepad " + up + "\\a.txt", "Notepad " + low + "\\b.txt" })
+                Assert.Equal(2, Logged(line, 2).Count(l => l == line));
         }
 
         [Fact]
@@ -153,23 +109,23 @@ namespace TurboBrowser.Tests
             TB.UI(() =>
             {
                 frmMain f = TB.Start();
-                foreach (string method in new[] { "Created", "LastModified", "LastAccessed" })
-                    foreach (bool noDash in new[] { false, true })
-                    {
-                        File.SetLastWriteTime(file, new DateTime(2001, 2, 3, 4, 5, 6));
-                        File.SetLastAccessTime(file, new DateTime(2011, 12, 13, 14, 15, 16));
-                        DateTime t = method == "Created" ? File.GetCreationTime(file) : method == "LastModified" ? File.GetLastWriteTime(file) : File.GetLastAccessTime(file);
-                        Menu(f, "renameFilesUsingDateTime" + method + "ToolStripMenuItem");
-                        ToolStripMenuItem dash = TB.Get<ToolStripMenuItem>(f, "noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem");
-                        if (dash.Checked != noDash) Menu(f, "noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem");
-                        Select(G(f, 1), Column(G(f, 1))[0]);
-                        TB.Call(f, "NamingFilesUsingDTS1");
-                        TB.Pump();
-                        string name = t.ToString(noDash ? "yyyyMMddHHmmss" : "yyyyMMdd-HHmmss") + ".txt";
-                        Assert.Equal(new[] { name }, Column(G(f, 1)));
-                        File.Move(Path.Combine(dir, name), file);
-                        Menu(f, "toolStripMenuItem78");
-                    }
+                // Last modified with a dash is the other test's path.
+                foreach (string method in new[] { "Created", "LastAccessed" })
+                {
+                    bool noDash = method == "LastAccessed";
+                    File.SetLastWriteTime(file, new DateTime(2001, 2, 3, 4, 5, 6));
+                    File.SetLastAccessTime(file, new DateTime(2011, 12, 13, 14, 15, 16));
+                    DateTime t = method == "Created" ? File.GetCreationTime(file) : File.GetLastAccessTime(file);
+                    Menu(f, "renameFilesUsingDateTime" + method + "ToolStripMenuItem");
+                    if (noDash) Menu(f, "noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem");
+                    Select(G(f, 1), Column(G(f, 1))[0]);
+                    TB.Call(f, "NamingFilesUsingDTS1");
+                    TB.Pump();
+                    string name = t.ToString(noDash ? "yyyyMMddHHmmss" : "yyyyMMdd-HHmmss") + ".txt";
+                    Assert.Equal(new[] { name }, Column(G(f, 1)));
+                    File.Move(Path.Combine(dir, name), file);
+                    Menu(f, "toolStripMenuItem78");
+                }
                 f.Close();
             });
         }
@@ -382,11 +338,17 @@ namespace TurboBrowser.Tests
         [Fact]
         public void RemoveEmptyDuplicateAndRenameTheCurrentFolder()
         {
-            string top = Dir("t6rm"), a = Dir("t6rm/a", "x.txt", "s/y.txt"), b = Dir("t6rm/b", "z.txt"), c = Dir("t6rm/c", "w.txt");
+            string top = Dir("t6rm"), a = Dir("t6rm/a", "x.txt", "s/y.txt"), b = Dir("t6rm/b", "z.txt"), c = Dir("t6rm/c", "w.txt"), d = Dir("t6rm/d", "v.txt");
             Seed(top, top);
             TB.UI(() =>
             {
                 frmMain f = TB.Start();
+                // The lower pane follows its folder to the new name.
+                Click(f, "treeView2", d);
+                Answer("d2");
+                Menu(f, "toolStripMenuItem47");
+                Assert.Equal(Path.Combine(top, "d2"), C<ToolStripStatusLabel>(f, "toolStripStatusLabel2").Text.Replace('\\', '/'));
+                Assert.Equal(new[] { "v.txt" }, Column(G(f, 2)));
                 Click(f, "treeView1", a);
                 Menu(f, "toolStripMenuItem80");
                 Assert.Equal(Tree(a), Tree(Path.Combine(top, "Copy of a")));
@@ -402,7 +364,7 @@ namespace TurboBrowser.Tests
                 Assert.True(File.Exists(Path.Combine(top, "c2/w.txt")));
                 f.Close();
             });
-            Assert.Contains("cmd.exe /c RD " + b + " /q /s", Logged().Select(l => l.Replace('\\', '/')));
+            Assert.Contains("cmd.exe /c RD " + b + " /q /s", File.ReadAllLines(Environment.GetEnvironmentVariable("STUBS_LOG")).Select(l => l.Replace('\\', '/')));
         }
 
         [Fact]

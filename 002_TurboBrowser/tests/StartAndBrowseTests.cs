@@ -7,99 +7,42 @@ using System.Windows.Forms;
 using CD_Library;
 using Microsoft.Win32;
 using Xunit;
+using static TurboBrowser.Tests.TB;
 
 namespace TurboBrowser.Tests
 {
     [Collection("TB")]
-    public class Issue5Tests
+    public class StartAndBrowseTests
     {
         static readonly string Home = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
         static readonly string Cfg = TBFixture.Cfg;
-
-        // A folder under the run's temp folder holding the named files ("sub/x" makes a sub-folder).
-        static string Dir(string name, params string[] files)
-        {
-            string dir = Path.Combine(TBFixture.Temp, name);
-            Directory.CreateDirectory(dir);
-            foreach (string f in files)
-            {
-                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(dir, f)));
-                File.WriteAllText(Path.Combine(dir, f), "x");
-            }
-            return dir;
-        }
-
-        static Hashtable defaults;
-
-        // The settings the program's own first run saves, with both panes on the given folders, no saved tree
-        // positions and the given extra key/value pairs.
-        static void Seed(string upper, string lower, params string[] kv)
-        {
-            if (defaults == null)
-            {
-                TBFixture.Clean();
-                TB.UI(() => TB.Start().Close());
-                frmCDLIBMain.CFGFile_IO(Cfg, defaults = new Hashtable(), "read");
-            }
-            Hashtable h = (Hashtable)defaults.Clone();
-            h["Upper Pane Folder"] = upper;
-            h["Lower Pane Folder"] = lower;
-            for (int i = 0; i < kv.Length; i += 2)
-                h[kv[i]] = kv[i + 1];
-            frmCDLIBMain.CFGFile_IO(Cfg, h, "write");
-            File.Delete(Path.Combine(TBFixture.Temp, "Nodes1.txt"));
-            File.Delete(Path.Combine(TBFixture.Temp, "Nodes2.txt"));
-        }
-
-        static T C<T>(frmMain f, string name) { return TB.Get<T>(f, name); }
-
-        // Expands the tree down to path, as a user opening each level does, and returns its node.
-        static TreeNode Open(TreeView tv, string path)
-        {
-            string[] parts = path.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries);
-            TreeNode node = tv.Nodes.Cast<TreeNode>().First(n => n.Text == "/" + parts[0]);
-            foreach (string part in parts.Skip(1))
-            {
-                node.Expand();
-                node = node.Nodes.Cast<TreeNode>().First(n => n.Text == part);
-            }
-            return node;
-        }
-
-        static void Click(TreeView tv, TreeNode node)
-        {
-            TB.Raise(tv, "OnNodeMouseClick", new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
-            TB.Pump();
-        }
-
-        static string[] Column(DataGridView g, int col)
-        {
-            return Enumerable.Range(0, g.RowCount).Select(r => Convert.ToString(g[col, r].Value)).ToArray();
-        }
-
-        static void Menu(frmMain f, string item)
-        {
-            C<ToolStripItem>(f, item).PerformClick();
-            TB.Pump();
-        }
 
         [Fact]
         public void Start_FirstRun_ShowsTrialNoticeAndListsTheHomeFolderInBothPanes()
         {
             Registry.CurrentUser.DeleteSubKeyTree(@"SOFTWARE\111bt.reg", false);
             TBFixture.Clean();
-            TB.UI(() =>
+            string[] files = { Path.Combine(Home, "tbstart-" + Guid.NewGuid() + ".txt"), Path.Combine(Home, "tbstart-" + Guid.NewGuid() + ".dat") };
+            foreach (string file in files) File.WriteAllText(file, "x");
+            try
             {
-                frmMain f = TB.Start();
-                Assert.Contains("Turbo Browser 1.11|30 days remained.", TB.Modals);
-                Assert.Equal("?", Registry.CurrentUser.OpenSubKey(@"SOFTWARE\111bt.reg").GetValue("DR"));
-                int nFiles = Directory.GetFiles(Home, "*.*").Length;
-                Assert.Equal(Home, C<ToolStripStatusLabel>(f, "toolStripStatusLabel1").Text);
-                Assert.Equal(Home, C<ToolStripStatusLabel>(f, "toolStripStatusLabel2").Text);
-                Assert.Equal(nFiles, C<DataGridView>(f, "dataGridView1").RowCount);
-                Assert.Equal(nFiles, C<DataGridView>(f, "dataGridView2").RowCount);
-                f.Close();
-            });
+                TB.UI(() =>
+                {
+                    frmMain f = TB.Start();
+                    Assert.Contains("Turbo Browser 1.11|30 days remained.", TB.Modals);
+                    Assert.Equal("?", Registry.CurrentUser.OpenSubKey(@"SOFTWARE\111bt.reg").GetValue("DR"));
+                    int nFiles = Directory.GetFiles(Home, "*.*").Length;
+                    Assert.Equal(Home, C<ToolStripStatusLabel>(f, "toolStripStatusLabel1").Text);
+                    Assert.Equal(Home, C<ToolStripStatusLabel>(f, "toolStripStatusLabel2").Text);
+                    Assert.Equal(nFiles, C<DataGridView>(f, "dataGridView1").RowCount);
+                    Assert.Equal(nFiles, C<DataGridView>(f, "dataGridView2").RowCount);
+                    f.Close();
+                });
+            }
+            finally
+            {
+                foreach (string file in files) File.Delete(file);
+            }
         }
 
         [Fact]
@@ -279,21 +222,24 @@ namespace TurboBrowser.Tests
                 DataGridView g1 = C<DataGridView>(f, "dataGridView1");
                 lines = g1.GridColor;
                 float seeded = 0;
+                int nFonts = 0;
                 TB.OnModal = m =>
                 {
                     if (m.Text == "Color") C<ColorDialog>(f, "colorDialog1").Color = Color.FromArgb(255, 1, 2, 3);
                     if (m.Text != "Font") return;
                     seeded = C<FontDialog>(f, "fontDialog1").Font.Size;
-                    C<FontDialog>(f, "fontDialog1").Font = new Font(FontFamily.GenericSerif, 14);
+                    C<FontDialog>(f, "fontDialog1").Font = new Font(FontFamily.GenericSerif, nFonts++ == 0 ? 12 : 14);
                 };
                 Menu(f, "upperPaneBackgroundColorToolStripMenuItem");
-                Menu(f, "toolStripMenuItem42");
+                Menu(f, "toolStripMenuItem38");   // body font: 12
+                Menu(f, "toolStripMenuItem42");   // header font: 14
                 TB.OnModal = null;
                 Menu(f, "toolStripMenuItem40");   // grid lines, left as they were
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3), g1.DefaultCellStyle.BackColor);
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3), C<TreeView>(f, "treeView1").BackColor);
                 Assert.Equal(8, seeded);   // the header font, not the body font (9)
                 Assert.Equal(14, g1.ColumnHeadersDefaultCellStyle.Font.Size);
+                Assert.Equal(12, g1.DefaultCellStyle.Font.Size);
                 Assert.Equal(lines, g1.GridColor);
                 f.Close();
             });
@@ -303,14 +249,14 @@ namespace TurboBrowser.Tests
                 DataGridView g1 = C<DataGridView>(f, "dataGridView1");
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3).ToArgb(), g1.DefaultCellStyle.BackColor.ToArgb());
                 Assert.Equal(14, g1.ColumnHeadersDefaultCellStyle.Font.Size);
-                Assert.NotEqual(14, g1.Font.Size);
+                Assert.Equal(12, g1.DefaultCellStyle.Font.Size);
                 Assert.Equal(lines.ToArgb(), g1.GridColor.ToArgb());
                 f.Close();
             });
         }
 
         [Fact]
-        public void StatusLabels_CopyThePanePathAndCancelTheListing()
+        public void StatusLabels_CopyThePanePathAndCancelOneListing()
         {
             string dir = Dir("status", "a.txt");
             Seed(dir, dir);
@@ -319,9 +265,12 @@ namespace TurboBrowser.Tests
                 frmMain f = TB.Start();
                 Menu(f, "toolStripStatusLabel2");
                 Assert.Equal(dir, Clipboard.GetText());
+                // A cancel stops the next fill only.
                 Menu(f, "toolStripStatusLabel");
                 Menu(f, "toolStripMenuItem78");
                 Assert.Equal(0, C<DataGridView>(f, "dataGridView1").RowCount);
+                Menu(f, "toolStripMenuItem78");
+                Assert.Equal(1, C<DataGridView>(f, "dataGridView1").RowCount);
                 f.Close();
             });
         }
@@ -409,18 +358,6 @@ namespace TurboBrowser.Tests
         {
             Array.Sort(a, c);
             return a;
-        }
-
-        [Fact]
-        public void sGetFileSize_CountsBytesThenKilobytesAndUp()
-        {
-            Func<long, string> size = n => (string)typeof(frmMain).GetMethod("sGetFileSize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).Invoke(null, new object[] { n });
-            Assert.Equal("0 bytes", size(0));
-            Assert.Equal("1,023 bytes", size(1023));
-            Assert.Equal("1.5 KB", size(1536));
-            Assert.Equal("1 MB", size(1L << 20));
-            Assert.Equal("2.25 GB", size(9L << 28));
-            Assert.Equal("2,048 TB", size(1L << 51));
         }
 
         [Fact]

@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
@@ -26,6 +27,9 @@ namespace TurboBrowser.Tests
             typeof(Microsoft.Win32.RegistryKey).Assembly.GetType("Microsoft.Win32.KeyHandler")
                 .GetField("user_store", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, Path.Combine(Temp, "registry"));
             Environment.SetEnvironmentVariable("STUBS_LOG", Path.Combine(Temp, "stubs.log"));
+            // The stand-ins in stubs/bin (cmd.exe, Notepad, net.exe, ...) are found on PATH, as the start command has it.
+            string stubs = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/bin"));
+            Environment.SetEnvironmentVariable("PATH", stubs + ":" + Environment.GetEnvironmentVariable("PATH"));
             Clean();
         }
 
@@ -110,6 +114,101 @@ namespace TurboBrowser.Tests
             f.Show();
             Pump();
             return f;
+        }
+
+        // A folder under the run's temp folder holding the named files ("sub/x" makes a sub-folder).
+        public static string Dir(string name, params string[] files)
+        {
+            string dir = Path.Combine(TBFixture.Temp, name);
+            Directory.CreateDirectory(dir);
+            foreach (string f in files)
+            {
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(dir, f)));
+                File.WriteAllText(Path.Combine(dir, f), "x");
+            }
+            return dir;
+        }
+
+        static Hashtable defaults;
+
+        // The settings the program's own first run saves, with both panes on the given folders, no saved tree
+        // positions and the given extra key/value pairs.
+        public static void Seed(string upper, string lower, params string[] kv)
+        {
+            if (defaults == null)
+            {
+                TBFixture.Clean();
+                UI(() => Start().Close());
+                CD_Library.frmCDLIBMain.CFGFile_IO(TBFixture.Cfg, defaults = new Hashtable(), "read");
+            }
+            Hashtable h = (Hashtable)defaults.Clone();
+            h["Upper Pane Folder"] = upper;
+            h["Lower Pane Folder"] = lower;
+            for (int i = 0; i < kv.Length; i += 2)
+                h[kv[i]] = kv[i + 1];
+            CD_Library.frmCDLIBMain.CFGFile_IO(TBFixture.Cfg, h, "write");
+            File.Delete(Path.Combine(TBFixture.Temp, "Nodes1.txt"));
+            File.Delete(Path.Combine(TBFixture.Temp, "Nodes2.txt"));
+        }
+
+        public static T C<T>(object o, string name) { return Get<T>(o, name); }
+
+        // Expands the tree down to path, as a user opening each level does, and returns its node.
+        public static TreeNode Open(TreeView tv, string path)
+        {
+            string[] parts = path.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries);
+            TreeNode node = tv.Nodes.Cast<TreeNode>().First(n => n.Text == "/" + parts[0]);
+            foreach (string part in parts.Skip(1))
+            {
+                node.Expand();
+                node = node.Nodes.Cast<TreeNode>().First(n => n.Text == part);
+            }
+            return node;
+        }
+
+        public static void Click(TreeView tv, TreeNode node)
+        {
+            Raise(tv, "OnNodeMouseClick", new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
+            Pump();
+        }
+
+        public static string[] Column(DataGridView g, int col = 1)
+        {
+            return Enumerable.Range(0, g.RowCount).Select(r => Convert.ToString(g[col, r].Value)).ToArray();
+        }
+
+        public static void Menu(frmMain f, string item, int ms = 1500)
+        {
+            C<ToolStripItem>(f, item).PerformClick();
+            Pump(ms);
+        }
+
+        public static void Select(DataGridView g, params string[] names)
+        {
+            g.ClearSelection();
+            foreach (string name in names)
+                g.Rows[Array.IndexOf(Column(g), name)].Selected = true;
+        }
+
+        // The next modal window gets its text boxes filled (InputBox) and is answered r (MessageBox): the closer
+        // ends it with OK, and r is put back as the window closes.
+        public static void Answer(string text, DialogResult r = DialogResult.OK)
+        {
+            OnModal = m =>
+            {
+                foreach (TextBox t in m.Controls.OfType<TextBox>()) t.Text = text;
+                m.FormClosed += delegate { typeof(Form).GetField("dialog_result", All).SetValue(m, r); };
+            };
+        }
+
+        // The stand-ins' record, once it holds line count times (they may run in a started process).
+        public static string[] Logged(string line, int count = 1)
+        {
+            string log = Environment.GetEnvironmentVariable("STUBS_LOG");
+            Stopwatch sw = Stopwatch.StartNew();
+            while (sw.ElapsedMilliseconds < 5000 && !(File.Exists(log) && File.ReadAllLines(log).Count(l => l == line) >= count))
+                Pump(100);
+            return File.Exists(log) ? File.ReadAllLines(log) : new string[0];
         }
 
         public static T Get<T>(object o, string field)

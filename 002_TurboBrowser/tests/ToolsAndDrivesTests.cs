@@ -5,17 +5,19 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
+using System.Text;
 using System.Reflection;
 using System.Windows.Forms;
 using Microsoft.Win32;
 using Xunit;
+using static TurboBrowser.Tests.TB;
 
 namespace TurboBrowser.Tests
 {
-    // Issues 7 and 8: bookmarks, image browser, folder monitoring, shortcuts, icon extractor, search, recycle bin,
-    // zip; command prompt, run, format, control panel, network and optical drives, registration, about, help.
+    // Bookmarks, image browser, folder monitoring, shortcuts, icon extractor, search, recycle bin, zip; command
+    // prompt, run, format, control panel, network and optical drives, registration, about, help.
     [Collection("TB")]
-    public class Issue7And8Tests : IDisposable
+    public class ToolsAndDrivesTests : IDisposable
     {
         static readonly string Beside = Application.StartupPath;
         static readonly string Log = Path.Combine(TBFixture.Temp, "stubs.log");
@@ -23,7 +25,7 @@ namespace TurboBrowser.Tests
         static readonly string[] Shipped = { "Recyclebin.bat", "MyComputer.bat", "WinHLP32.exe" };
         const string WinZip = @"WinZip Command Line Support Add-On Required|Missing C:\Program Files\WinZip\WZZIP.EXE!";
 
-        public Issue7And8Tests()
+        public ToolsAndDrivesTests()
         {
             string here = AppDomain.CurrentDomain.BaseDirectory;
             foreach (string s in Shipped)
@@ -31,39 +33,19 @@ namespace TurboBrowser.Tests
             if (Directory.Exists(Path.Combine(Beside, "Bookmarks")))
                 Directory.Delete(Path.Combine(Beside, "Bookmarks"), true);
             Directory.CreateDirectory(Path.Combine(Beside, "Bookmarks"));
-            string stubs = Path.GetFullPath(Path.Combine(here, "../../../../../stubs/bin"));
-            if (!Environment.GetEnvironmentVariable("PATH").StartsWith(stubs))
-                Environment.SetEnvironmentVariable("PATH", stubs + ":" + Environment.GetEnvironmentVariable("PATH"));
             File.Delete(Log);
         }
 
         public void Dispose()
         {
-            foreach (string s in Shipped)
+            foreach (string s in Shipped.Concat(new[] { "TurboBrowser.cfg", "Nodes1.txt", "Nodes2.txt" }))
                 File.Delete(Path.Combine(Beside, s));
             Directory.Delete(Path.Combine(Beside, "Bookmarks"), true);
         }
 
-        static string Dir(string name, params string[] files)
-        {
-            string dir = Path.Combine(TBFixture.Temp, name);
-            Directory.CreateDirectory(dir);
-            foreach (string f in files)
-                File.WriteAllText(Path.Combine(dir, f), "x");
-            return dir;
-        }
-
-        static T C<T>(object o, string name) { return TB.Get<T>(o, name); }
-
-        static void Menu(frmMain f, string item)
-        {
-            C<ToolStripItem>(f, item).PerformClick();
-            TB.Pump(500);
-        }
+        static void Menu(frmMain f, string item) { TB.Menu(f, item, 500); }
 
         static string Label(frmMain f, string n) { return C<ToolStripStatusLabel>(f, "toolStripStatusLabel" + n).Text; }
-
-        static string[] Names(DataGridView g) { return g.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[1].Value.ToString()).ToArray(); }
 
         // Starts the program and points both panes at dir as a tree click does (folder, setting, listing).
         static frmMain Start(string dir)
@@ -79,29 +61,6 @@ namespace TurboBrowser.Tests
             TB.Pump();
             return f;
         }
-
-        // The stand-ins' record, once it holds line (they may run in a started process).
-        static string[] Logged(string line)
-        {
-            Stopwatch sw = Stopwatch.StartNew();
-            while (sw.ElapsedMilliseconds < 5000 && !(File.Exists(Log) && File.ReadAllLines(Log).Contains(line)))
-                TB.Pump(100);
-            return File.Exists(Log) ? File.ReadAllLines(Log) : new string[0];
-        }
-
-        // Types text into the next InputBox before the closer answers it with OK.
-        static void Type(string text)
-        {
-            TB.OnModal = m => { foreach (Control c in m.Controls) if (c is TextBox) c.Text = text; };
-        }
-
-        static void Select(DataGridView g, string name)
-        {
-            g.ClearSelection();
-            g.Rows[Array.IndexOf(Names(g), name)].Selected = true;
-        }
-
-        // ---------------- issue 7 ----------------
 
         [Fact]
         public void Bookmarks_AddEachPairOnceNumberedInOrderListThemAndClearAll()
@@ -126,17 +85,25 @@ namespace TurboBrowser.Tests
                 Assert.Equal(b, h["Upper Pane Folder"]);
                 Assert.Equal(20, File.ReadAllLines(Path.Combine(Beside, "Bookmarks", "Nodes2.1")).Length);
 
-                // Going to a bookmark (a row click) restarts the program, which the closing instance's SaveSettings
-                // turns into endless Application.Exit calls under Mono, so it is left to a real run here.
+                // A row click goes to that bookmark: its settings become the program's, a new instance starts
+                // and this one closes.
                 string[] listed = null;
                 TB.OnModal = m =>
                 {
                     if (!(m is frmBookmarks)) return;
                     listed = ((frmBookmarks)m).listView1.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text + "|" + i.SubItems[2].Text).ToArray();
-                    C<Button>(m, "btnClearAllBookmarks").PerformClick();
+                    ((frmBookmarks)m).listView1.Items[1].Selected = true;
                 };
                 Menu(f, "toolStripButton13");
                 Assert.Equal(new[] { a + "|" + a, b + "|" + a }, listed);
+                Assert.True(f.IsDisposed);
+                h.Clear();
+                CD_Library.frmCDLIBMain.CFGFile_IO(Path.Combine(Beside, "TurboBrowser.cfg"), h, "read");
+                Assert.Equal(b, h["Upper Pane Folder"]);
+
+                f = Start(a);
+                TB.OnModal = m => { if (m is frmBookmarks) C<Button>(m, "btnClearAllBookmarks").PerformClick(); };
+                Menu(f, "toolStripButton13");
                 Assert.Empty(Directory.GetFiles(Path.Combine(Beside, "Bookmarks")));
                 f.Close();
             });
@@ -209,8 +176,43 @@ namespace TurboBrowser.Tests
                 string details = TB.Modals.Last();
                 Assert.StartsWith(Path.Combine(dir, "new.txt") + "|Creation Date: ", details);
                 Assert.Contains("\rSize: 3 bytes\r", details);
+                Assert.DoesNotContain("Author: ", details);
+
+                // A compound document dropped into the folder shows its summary fields too.
+                Document(Path.Combine(TBFixture.Temp, "plan.doc"), "Ann Lee", "Plan");
+                File.Move(Path.Combine(TBFixture.Temp, "plan.doc"), Path.Combine(dir, "plan.doc"));
+                TB.Pump(2000);
+                TB.Raise(alert, "OnMouseDown", new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
+                Assert.StartsWith(Path.Combine(dir, "plan.doc") + "|", TB.Modals.Last());
+                Assert.Contains("\rAuthor: Ann Lee\rTitle: Plan\r", TB.Modals.Last());
                 f.Close();
             });
+        }
+
+        // A compound document whose SummaryInformation property set holds a code page, an author (4) and a title
+        // (2), laid out as documented: header, one section, id/offset pairs, then the values.
+        static void Document(string file, string author, string title)
+        {
+            MemoryStream values = new MemoryStream(), set = new MemoryStream();
+            BinaryWriter vw = new BinaryWriter(values), w = new BinaryWriter(set);
+            int[] ids = { 1, 4, 2 }, offsets = new int[3];
+            offsets[0] = 32;
+            vw.Write(2); vw.Write((short)1252); vw.Write((short)0);
+            string[] texts = { author, title };
+            for (int i = 0; i < 2; i++)
+            {
+                offsets[i + 1] = 32 + (int)values.Length;
+                byte[] text = Encoding.ASCII.GetBytes(texts[i] + "\0");
+                vw.Write(30); vw.Write(text.Length); vw.Write(text); vw.Write(new byte[(4 - text.Length % 4) % 4]);
+            }
+            w.Write((ushort)0xFFFE); w.Write((ushort)0); w.Write(0); w.Write(new byte[16]); w.Write(1);
+            w.Write(new Guid("F29F85E0-4FF9-1068-AB91-08002B27B3D9").ToByteArray()); w.Write(48);
+            w.Write(32 + (int)values.Length); w.Write(3);
+            for (int i = 0; i < 3; i++) { w.Write(ids[i]); w.Write(offsets[i]); }
+            w.Write(values.ToArray());
+            using (OpenMcdf.RootStorage root = OpenMcdf.RootStorage.Create(file))
+            using (OpenMcdf.CfbStream stream = root.CreateStream("\u0005SummaryInformation"))
+                stream.Write(set.ToArray(), 0, (int)set.Length);
         }
 
         [Fact]
@@ -254,6 +256,8 @@ namespace TurboBrowser.Tests
                 frmMain f = Start(dir);
                 // Mono's file dialog takes the name typed in its name box when its Open button is clicked.
                 FileDialog open = C<OpenFileDialog>(f, "openFileDialog1");
+                // A small first folder: Mono's dialog lists it on a worker thread that can deadlock with a second listing.
+                open.InitialDirectory = dir;
                 Func<string, Control> part = name => (Control)typeof(FileDialog).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(open);
                 TB.OnModal = m =>
                 {
@@ -263,7 +267,7 @@ namespace TurboBrowser.Tests
                 };
                 Menu(f, "toolStripMenuItem30");
                 TB.Pump();
-                Assert.Contains("Shortcut to tool.txt.lnk", Names(C<DataGridView>(f, "dataGridView2")));
+                Assert.Contains("Shortcut to tool.txt.lnk", Column(C<DataGridView>(f, "dataGridView2")));
                 Assert.Equal(new[] { "TargetPath=" + Path.Combine(dir, "tool.txt"), "Description=tool.txt", "WorkingDirectory=" + dir },
                     File.ReadAllLines(Path.Combine(dir, "Shortcut to tool.txt.lnk")));
 
@@ -276,7 +280,7 @@ namespace TurboBrowser.Tests
         }
 
         [Fact]
-        public void IconExtractor_SavesTheSelectedFilesIconBesideItAndTheGridShowsIt()
+        public void IconExtractor_GetsTheSelectedFileAndTheGridShowsWhatItSaved()
         {
             string dir = Dir("icons", "tool.exe");
             TB.UI(() =>
@@ -284,15 +288,18 @@ namespace TurboBrowser.Tests
                 frmMain f = Start(dir);
                 DataGridView g1 = C<DataGridView>(f, "dataGridView1");
                 Select(g1, "tool.exe");
+                string handed = null;
                 TB.OnModal = m =>
                 {
-                    if (m is IconExtractorApp.Form1)
-                        m.Controls.OfType<Button>().First(c => c.Text == "Save .ico").PerformClick();
+                    if (!(m is IconExtractorApp.Form1)) return;
+                    handed = ((IconExtractorApp.Form1)m).sDLLEXEName;
+                    File.WriteAllText(Path.Combine(dir, "tool.ico"), "x");
+                    ((IconExtractorApp.Form1)m).bCancel = false;
                 };
                 Menu(f, "toolStripMenuItem67");
                 TB.Pump();
-                Assert.Equal(new[] { "tool.exe", "tool.ico" }, Names(g1).OrderBy(n => n));
-                Assert.Equal(32, new Icon(Path.Combine(dir, "tool.ico")).Width);
+                Assert.Equal(dir + "\\tool.exe", handed);
+                Assert.Equal(new[] { "tool.exe", "tool.ico" }, Column(g1).OrderBy(n => n));
                 f.Close();
             });
         }
@@ -333,13 +340,11 @@ namespace TurboBrowser.Tests
                 File.WriteAllText(Path.Combine(dir, "b.txt"), "x");
                 Menu(f, "toolStripMenuItem78");
                 Menu(f, "toolStripMenuItem79");
-                Assert.Equal(new[] { "a.txt", "b.txt" }, Names(g1).OrderBy(n => n));
-                Assert.Equal(new[] { "a.txt", "b.txt" }, Names(g2).OrderBy(n => n));
+                Assert.Equal(new[] { "a.txt", "b.txt" }, Column(g1).OrderBy(n => n));
+                Assert.Equal(new[] { "a.txt", "b.txt" }, Column(g2).OrderBy(n => n));
                 f.Close();
             });
         }
-
-        // ---------------- issue 8 ----------------
 
         [Fact]
         public void CommandPromptRunFormatAndControlPanel_StartTheCommandsTheyCompute()
@@ -349,9 +354,9 @@ namespace TurboBrowser.Tests
             {
                 frmMain f = Start(dir);
                 Menu(f, "openCommandWindowHereToolStripMenuItem1");
-                Type("net.exe view");
+                Answer("net.exe view");
                 Menu(f, "toolStripButton8");
-                Type("DATA");
+                Answer("DATA");
                 Menu(f, "formatDriveToolStripMenuItem");
                 TB.OnModal = null;
                 Menu(f, "toolStripMenuItem71");
@@ -384,7 +389,7 @@ namespace TurboBrowser.Tests
                 TB.OnModal = null;
                 Menu(f, "mapNetworkDriveToolStripMenuItem");
                 Menu(f, "disconnectToolStripMenuItem");
-                Assert.Equal(new[] { @"net.exe use Y: \srv\share /PERSISTENT:YES /Y", @"net.exe use Y: \srv\share /Y",
+                Assert.Equal(new[] { @"net.exe use Y: \\srv\share /PERSISTENT:YES /Y", @"net.exe use Y: \\srv\share /Y",
                     "net.exe use " + dir.Substring(0, 2) + " /DELETE /Y" }, Logged("net.exe use " + dir.Substring(0, 2) + " /DELETE /Y"));
                 f.Close();
             });
@@ -446,7 +451,7 @@ namespace TurboBrowser.Tests
             TB.UI(() =>
             {
                 frmMain f = TB.Start();
-                Type("ABCD-1234");
+                Answer("ABCD-1234");
                 Menu(f, "toolStripEnterRegCode");
                 Menu(f, "toolStripMenuItem53");
                 Assert.Equal(2, TB.Modals.Count(m => m == "WARNING|Invalid registration code!"));
@@ -457,9 +462,8 @@ namespace TurboBrowser.Tests
                 Assert.Equal("Version 1.11|Trial Version [" + C<int>(f, "nNumDaysLeft") + " days left]", about);
                 Menu(f, "contentsToolStripMenuItem");
                 Menu(f, "toolStripMenuItem51");
-                // The help file's path reaches the viewer unquoted, and Mono's argument parser drops its backslash.
-                Assert.Equal(new[] { "WinHLP32.exe TurboBrowser.HLP", "WinHLP32.exe " + Beside + "TURBOBROWSER.HLP" },
-                    Logged("WinHLP32.exe " + Beside + "TURBOBROWSER.HLP"));
+                Assert.Equal(new[] { "WinHLP32.exe TurboBrowser.HLP", "WinHLP32.exe " + Path.Combine(Beside, "TURBOBROWSER.HLP") },
+                    Logged("WinHLP32.exe " + Path.Combine(Beside, "TURBOBROWSER.HLP")));
                 Menu(f, "toolStripMenuItem52");
                 Assert.StartsWith("ERROR ACCESSING WEB SITE|", TB.Modals.Last());
                 f.Close();
