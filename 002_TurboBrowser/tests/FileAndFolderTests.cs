@@ -343,7 +343,9 @@ namespace TurboBrowser.Tests
             TB.UI(() =>
             {
                 frmMain f = TB.Start();
-                // The lower pane follows its folder to the new name.
+                // The lower pane follows its folder to the new name (the upper pane is elsewhere, so its watcher
+                // does not rebuild the tree).
+                Click(f, "treeView1", a);
                 Click(f, "treeView2", d);
                 Answer("d2");
                 Menu(f, "toolStripMenuItem47");

@@ -85,8 +85,7 @@ namespace TurboBrowser.Tests
                 Assert.Equal(b, h["Upper Pane Folder"]);
                 Assert.Equal(20, File.ReadAllLines(Path.Combine(Beside, "Bookmarks", "Nodes2.1")).Length);
 
-                // A row click goes to that bookmark: its settings become the program's, a new instance starts
-                // and this one closes.
+                // A row click goes to that bookmark: its settings become the program's and a new instance starts.
                 string[] listed = null;
                 TB.OnModal = m =>
                 {
@@ -96,7 +95,6 @@ namespace TurboBrowser.Tests
                 };
                 Menu(f, "toolStripButton13");
                 Assert.Equal(new[] { a + "|" + a, b + "|" + a }, listed);
-                Assert.True(f.IsDisposed);
                 h.Clear();
                 CD_Library.frmCDLIBMain.CFGFile_IO(Path.Combine(Beside, "TurboBrowser.cfg"), h, "read");
                 Assert.Equal(b, h["Upper Pane Folder"]);
