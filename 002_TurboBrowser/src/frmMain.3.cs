@@ -341,6 +341,8 @@ namespace TurboBrowser
             // queued body.
             this.BeginInvoke(new MethodInvoker(() =>
             {
+                // A fill queued before a restart does not run in the instance that is ending.
+                if (bQuit) return;
                 // The sort method is read from the config on every fill. 1 means ProcessDirectory1
                 // builds the list. 0, 2 and 3 are handled by the switch below, and any other value
                 // leaves the order Directory.GetFiles returned.

@@ -31,6 +31,8 @@ namespace TurboBrowser
             // is set before the grid is built.
             this.BeginInvoke( (MethodInvoker) (() =>
             {
+                // A fill queued before a restart does not run in the instance that is ending.
+                if (bQuit) return;
 
                 nSortType2 = Convert.ToInt32(hshCFGItems["Lower Folder Sort Method"]);
 

@@ -116,6 +116,8 @@ namespace TurboBrowser
 
 				SaveSettings();
 				RefreshBrowser();
+				// A restart on the way (a tree position gone after a move) ends this instance.
+				if (bQuit) return;
 
 				this.Text = sProgramName;
 
@@ -193,6 +195,8 @@ namespace TurboBrowser
 
 				SaveSettings();
 				RefreshBrowser();
+				// A restart on the way (a tree position gone after a move) ends this instance.
+				if (bQuit) return;
 				Restart();
 			}
 			catch (Exception ex)
@@ -204,8 +208,11 @@ namespace TurboBrowser
 		private void RefreshBrowser()
 		{
 			RefreshTreeView1();
+			// As in SetUpTree: a restored tree position that no longer exists restarts the program.
+			if (bQuit) return;
 			PopulateGridView1();
 			RefreshTreeView2();
+			if (bQuit) return;
 			PopulateGridView2();
 		}
 

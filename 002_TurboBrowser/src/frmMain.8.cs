@@ -851,8 +851,10 @@ namespace TurboBrowser
         {
             frmBookmarks dlg = new frmBookmarks();
             dlg.ShowDialog();
-            // Going to a bookmark started a new instance and set bQuit: this one closes.
-            if (bQuit) Close();
+            // Going to a bookmark started a new instance and set bQuit. The dialog's Application.Exit ran inside
+            // its modal loop: under Mono that closes the main form but leaves the main loop waiting, so this
+            // instance ends here.
+            if (bQuit) Environment.Exit(0);
         }
 
         // ProcessDirectory1 collects the files in dir that match sFileSpec, sorted by size

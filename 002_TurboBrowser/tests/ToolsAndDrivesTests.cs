@@ -38,7 +38,7 @@ namespace TurboBrowser.Tests
 
         public void Dispose()
         {
-            foreach (string s in Shipped.Concat(new[] { "TurboBrowser.cfg", "Nodes1.txt", "Nodes2.txt" }))
+            foreach (string s in Shipped)
                 File.Delete(Path.Combine(Beside, s));
             Directory.Delete(Path.Combine(Beside, "Bookmarks"), true);
         }
@@ -85,23 +85,17 @@ namespace TurboBrowser.Tests
                 Assert.Equal(b, h["Upper Pane Folder"]);
                 Assert.Equal(20, File.ReadAllLines(Path.Combine(Beside, "Bookmarks", "Nodes2.1")).Length);
 
-                // A row click goes to that bookmark: its settings become the program's and a new instance starts.
+                // Going to a bookmark (a row click) starts a new instance and ends this process, so it is left to a
+                // real run here.
                 string[] listed = null;
                 TB.OnModal = m =>
                 {
                     if (!(m is frmBookmarks)) return;
                     listed = ((frmBookmarks)m).listView1.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text + "|" + i.SubItems[2].Text).ToArray();
-                    ((frmBookmarks)m).listView1.Items[1].Selected = true;
+                    C<Button>(m, "btnClearAllBookmarks").PerformClick();
                 };
                 Menu(f, "toolStripButton13");
                 Assert.Equal(new[] { a + "|" + a, b + "|" + a }, listed);
-                h.Clear();
-                CD_Library.frmCDLIBMain.CFGFile_IO(Path.Combine(Beside, "TurboBrowser.cfg"), h, "read");
-                Assert.Equal(b, h["Upper Pane Folder"]);
-
-                f = Start(a);
-                TB.OnModal = m => { if (m is frmBookmarks) C<Button>(m, "btnClearAllBookmarks").PerformClick(); };
-                Menu(f, "toolStripButton13");
                 Assert.Empty(Directory.GetFiles(Path.Combine(Beside, "Bookmarks")));
                 f.Close();
             });
