@@ -344,6 +344,7 @@ namespace TurboBrowser
 			UPFontStyle = (System.Drawing.FontStyle) UPConverter.ConvertFromString(sUPFontstyle);
 			dataGridView1.Font = new Font(sUPFontName, fUPFontSize, UPFontStyle, System.Drawing.GraphicsUnit.Point);	
 			dataGridView1.DefaultCellStyle.Font = dataGridView1.Font;
+			dataGridView1.RowTemplate.Height = dataGridView1.Font.Height + 9;   // Mono draws no text in a row too short for its font
 
 			// FontConverter Colum Headers
 			dataGridView1.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sUPCHFontColor));
@@ -404,6 +405,7 @@ namespace TurboBrowser
 			LPFontStyle = (System.Drawing.FontStyle) LPConverter.ConvertFromString(sLPFontstyle);
 			dataGridView2.Font = new Font(sLPFontName, fLPFontSize, LPFontStyle, System.Drawing.GraphicsUnit.Point);	
 			dataGridView2.DefaultCellStyle.Font = dataGridView2.Font;
+			dataGridView2.RowTemplate.Height = dataGridView2.Font.Height + 9;   // Mono draws no text in a row too short for its font
 
 			// FontConverter Colum Headers
 			dataGridView2.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sLPCHFontColor));

@@ -228,10 +228,10 @@ namespace TurboBrowser.Tests
                     if (m.Text == "Color") C<ColorDialog>(f, "colorDialog1").Color = Color.FromArgb(255, 1, 2, 3);
                     if (m.Text != "Font") return;
                     seeded = C<FontDialog>(f, "fontDialog1").Font.Size;
-                    C<FontDialog>(f, "fontDialog1").Font = new Font(FontFamily.GenericSerif, nFonts++ == 0 ? 12 : 14);
+                    C<FontDialog>(f, "fontDialog1").Font = new Font(FontFamily.GenericSerif, nFonts++ == 0 ? 16 : 14);
                 };
                 Menu(f, "upperPaneBackgroundColorToolStripMenuItem");
-                Menu(f, "toolStripMenuItem38");   // body font: 12
+                Menu(f, "toolStripMenuItem38");   // body font: 16
                 Menu(f, "toolStripMenuItem42");   // header font: 14
                 TB.OnModal = null;
                 Menu(f, "toolStripMenuItem40");   // grid lines, left as they were
@@ -239,7 +239,7 @@ namespace TurboBrowser.Tests
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3), C<TreeView>(f, "treeView1").BackColor);
                 Assert.Equal(8, seeded);   // the header font, not the body font (9)
                 Assert.Equal(14, g1.ColumnHeadersDefaultCellStyle.Font.Size);
-                Assert.Equal(12, g1.DefaultCellStyle.Font.Size);
+                Assert.Equal(16, g1.DefaultCellStyle.Font.Size);
                 Assert.Equal(lines, g1.GridColor);
                 f.Close();
             });
@@ -249,7 +249,8 @@ namespace TurboBrowser.Tests
                 DataGridView g1 = C<DataGridView>(f, "dataGridView1");
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3).ToArgb(), g1.DefaultCellStyle.BackColor.ToArgb());
                 Assert.Equal(14, g1.ColumnHeadersDefaultCellStyle.Font.Size);
-                Assert.Equal(12, g1.DefaultCellStyle.Font.Size);
+                Assert.Equal(16, g1.DefaultCellStyle.Font.Size);
+                Assert.True(g1.Rows[0].Height > g1.DefaultCellStyle.Font.Height);   // the rows have room for it
                 Assert.Equal(lines.ToArgb(), g1.GridColor.ToArgb());
                 f.Close();
             });
