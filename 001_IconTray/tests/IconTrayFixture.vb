@@ -20,6 +20,13 @@ Public Class IconTrayFixture
         Dim sRegistry As String = Path.Combine(Path.GetTempPath(), "IconTray.Tests.registry")
         If Directory.Exists(sRegistry) Then Directory.Delete(sRegistry, True)
         GetType(Microsoft.Win32.RegistryKey).Assembly.GetType("Microsoft.Win32.KeyHandler").GetField("user_store", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, sRegistry)
+        'Mono's file dialog remembers its last folder in ~/.mono/mwf_config and hangs when that folder is gone (an
+        'earlier run's temp folder): each run keeps that memory in a file of its own
+        Dim sDialogs As String = Path.Combine(Path.GetTempPath(), "IconTray.Tests.mwf_config")
+        File.Delete(sDialogs)
+        For Each sField As String In {"default_file_name", "full_file_name"}
+            GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig+MWFConfigInstance").GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, sDialogs)
+        Next
     End Sub
 
     Public Sub New()

@@ -26,6 +26,11 @@ namespace TurboBrowser.Tests
             // reads once, so it is pointed at the temp folder before the first registry use.
             typeof(Microsoft.Win32.RegistryKey).Assembly.GetType("Microsoft.Win32.KeyHandler")
                 .GetField("user_store", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, Path.Combine(Temp, "registry"));
+            // Mono's file dialog remembers its last folder in ~/.mono/mwf_config and hangs when that folder is gone (an
+            // earlier run's temp folder), so the run keeps that memory in its own folder too.
+            foreach (string field in new[] { "default_file_name", "full_file_name" })
+                typeof(Form).Assembly.GetType("System.Windows.Forms.MWFConfig+MWFConfigInstance")
+                    .GetField(field, BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, Path.Combine(Temp, "mwf_config"));
             Environment.SetEnvironmentVariable("STUBS_LOG", Path.Combine(Temp, "stubs.log"));
             // The stand-ins in stubs/bin (cmd.exe, Notepad, net.exe, ...) are found on PATH, as the start command has it.
             string stubs = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/bin"));

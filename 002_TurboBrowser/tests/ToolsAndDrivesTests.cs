@@ -248,8 +248,6 @@ namespace TurboBrowser.Tests
                 frmMain f = Start(dir);
                 // Mono's file dialog takes the name typed in its name box when its Open button is clicked.
                 FileDialog open = C<OpenFileDialog>(f, "openFileDialog1");
-                // A small first folder: Mono's dialog lists it on a worker thread that can deadlock with a second listing.
-                open.InitialDirectory = dir;
                 Func<string, Control> part = name => (Control)typeof(FileDialog).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(open);
                 TB.OnModal = m =>
                 {
