@@ -359,8 +359,7 @@ namespace TurboBrowser
         sUPFontColor = Convert.ToString(fontDialog1.Color.ToArgb());
         dataGridView1.DefaultCellStyle.ForeColor = Color.FromArgb(Convert.ToInt32(sUPFontColor));
         dataGridView1.Font = new Font(sUPFontName, fUPFontSize, UPFontStyle, GraphicsUnit.Point);
-        dataGridView1.DefaultCellStyle.Font = dataGridView1.Font;
-        dataGridView1.RowTemplate.Height = dataGridView1.Font.Height + 9;   // Mono draws no text in a row too short for its font
+        SetRowFont(dataGridView1);
         treeView1.Font = dataGridView1.Font;
         treeView1.ForeColor = dataGridView1.DefaultCellStyle.ForeColor;
         hshCFGItems["Upper Pane Font Name"] = sUPFontName;
@@ -385,8 +384,7 @@ namespace TurboBrowser
         sLPFontColor = Convert.ToString(fontDialog1.Color.ToArgb());
         dataGridView2.DefaultCellStyle.ForeColor = Color.FromArgb(Convert.ToInt32(sLPFontColor));
         dataGridView2.Font = new Font(sLPFontName, fLPFontSize, LPFontStyle, GraphicsUnit.Point);
-        dataGridView2.DefaultCellStyle.Font = dataGridView2.Font;
-        dataGridView2.RowTemplate.Height = dataGridView2.Font.Height + 9;   // Mono draws no text in a row too short for its font
+        SetRowFont(dataGridView2);
         treeView2.Font = dataGridView2.Font;
         treeView2.ForeColor = dataGridView2.DefaultCellStyle.ForeColor;
         hshCFGItems["Lower Pane Font Name"] = sLPFontName;

@@ -75,6 +75,16 @@ namespace TurboBrowser
 		}
 
 		/// <summary>
+		/// The grid's rows take its font. Mono draws no text in a row too short for its font, so rows get the
+		/// height .NET gives its default font: the font's height + 9.
+		/// </summary>
+		static void SetRowFont(DataGridView dgv)
+		{
+			dgv.DefaultCellStyle.Font = dgv.Font;
+			dgv.RowTemplate.Height = dgv.Font.Height + 9;
+		}
+
+		/// <summary>
 		/// Example: 512 gives "512 bytes", 1536 gives "1.5 KB".
 		/// </summary>
 		static string sGetFileSize(long lSize)

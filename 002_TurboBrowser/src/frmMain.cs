@@ -343,8 +343,7 @@ namespace TurboBrowser
 			// Italic". An unknown name throws.
 			UPFontStyle = (System.Drawing.FontStyle) UPConverter.ConvertFromString(sUPFontstyle);
 			dataGridView1.Font = new Font(sUPFontName, fUPFontSize, UPFontStyle, System.Drawing.GraphicsUnit.Point);	
-			dataGridView1.DefaultCellStyle.Font = dataGridView1.Font;
-			dataGridView1.RowTemplate.Height = dataGridView1.Font.Height + 9;   // Mono draws no text in a row too short for its font
+			SetRowFont(dataGridView1);
 
 			// FontConverter Colum Headers
 			dataGridView1.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sUPCHFontColor));
@@ -404,8 +403,7 @@ namespace TurboBrowser
 			System.ComponentModel.TypeConverter LPConverter = System.ComponentModel.TypeDescriptor.GetConverter(typeof(FontStyle));
 			LPFontStyle = (System.Drawing.FontStyle) LPConverter.ConvertFromString(sLPFontstyle);
 			dataGridView2.Font = new Font(sLPFontName, fLPFontSize, LPFontStyle, System.Drawing.GraphicsUnit.Point);	
-			dataGridView2.DefaultCellStyle.Font = dataGridView2.Font;
-			dataGridView2.RowTemplate.Height = dataGridView2.Font.Height + 9;   // Mono draws no text in a row too short for its font
+			SetRowFont(dataGridView2);
 
 			// FontConverter Colum Headers
 			dataGridView2.ColumnHeadersDefaultCellStyle.ForeColor = System.Drawing.Color.FromArgb(Convert.ToInt32(sLPCHFontColor));
