@@ -68,7 +68,7 @@ namespace TurboBrowser
         private enum RecycleFlags : int
         {
             SHERB_NOCONFIRMATION = 0x00000001,
-            SHERB_NOPROGRESSUI = 0x00000001,
+            SHERB_NOPROGRESSUI = 0x00000002,
             SHERB_NOSOUND = 0x00000004
         }
 
@@ -76,7 +76,7 @@ namespace TurboBrowser
         public struct SHFILEINFO
         {
             public IntPtr hIcon;
-            public IntPtr iIcon;
+            public int iIcon;
             public uint dwAttributes;
             /// <summary>
             /// The fixed lengths must match the native buffers, or the struct will not marshal

@@ -69,7 +69,11 @@ namespace TurboBrowser
 
         private void btnOK_Click(object sender, EventArgs e)
         {
-            LoadFolders();
+            // With no row selected there is nothing to restore, and OK only closes.
+            if (listView1.SelectedIndices.Count > 0)
+                LoadFolders();
+            else
+                Close();
         }
 
         private void LoadFolders()
@@ -82,6 +86,10 @@ namespace TurboBrowser
 
             try
             {
+                // A missing bookmark file ends the restore before the live files are touched.
+                foreach (string sFile in new[] { sCFGFileName, sNodes1FileName, sNodes2FileName })
+                    if (!File.Exists(sFile))
+                        throw new FileNotFoundException("Could not find file '" + sFile + "'.");
                 // File.Copy below does not overwrite, so the live files are removed first.
                 // File.Delete does not throw when a file is absent.
                 File.Delete(Application.StartupPath + "\\TurboBrowser.cfg");

@@ -383,7 +383,7 @@ namespace TurboBrowser
                         {
                             MessageBox.Show(e.Message + "\r\r" + sUpperPaneFolder +
                                             " will be disconnected.", "WARNING!", MessageBoxButtons.OK,
-                                MessageBoxIcon.Question);
+                                MessageBoxIcon.Warning);
                             DisconnectMappedDrive(sUpperPaneFolder);
                         }
                         else
@@ -410,6 +410,7 @@ namespace TurboBrowser
                 if (bCancel)
                 {
                     bCancel = bRecursiveCall = false;
+                    Cursor = Cursors.Default;
                     return;
                 }
 
@@ -417,10 +418,11 @@ namespace TurboBrowser
                 time.Reset();
                 time.Start();
 
-                // This returns with the wait cursor reset but bRecursiveCall still true.
+                // No folder is selected, so there is nothing to load.
                 if (string.IsNullOrEmpty(toolStripStatusLabel1.Text))
                 {
                     Cursor = Cursors.Default;
+                    bRecursiveCall = false;
                     return;
                 }
                 // The path is taken back from the label that GetDesktopUpperFolder just wrote. By
@@ -610,7 +612,9 @@ namespace TurboBrowser
 
                                 if (shinfo.hIcon != IntPtr.Zero)
                                 {
-                                    System.Drawing.Icon myIcon = System.Drawing.Icon.FromHandle(shinfo.hIcon);
+                                    // The icon gets its own copy, so the shell's handle is destroyed.
+                                    System.Drawing.Icon myIcon = (System.Drawing.Icon)System.Drawing.Icon.FromHandle(shinfo.hIcon).Clone();
+                                    DestroyIcon(shinfo.hIcon);
 
                                     if (bShowFileSizeInBytes)
                                     {
@@ -642,7 +646,7 @@ namespace TurboBrowser
 
                                     if (toolStripProgressBar2.Value < toolStripProgressBar2.Maximum)
                                     {
-                                        toolStripProgressBar2.Value = fileEntries1.Length;
+                                        toolStripProgressBar2.Value = NumFiles;
                                     }
                                     Application.DoEvents();
                                     if (bCancel)
@@ -673,8 +677,8 @@ namespace TurboBrowser
                     time.Stop();
 
                     // Elapsed time is shown in seconds. Example: 1534 ms gives "1.534". The
-                    // "#,###" format turns a count of 0 into an empty string.
-                    toolStripStatusLabel.Text = NumFilesInFolder.ToString("#,###") + " file(s) loaded in upper grid in " +
+                    // "#,##0" format shows a count of 0 as "0".
+                    toolStripStatusLabel.Text = NumFilesInFolder.ToString("#,##0") + " file(s) loaded in upper grid in " +
                                                 0.001 * time.ElapsedMilliseconds + " second(s)";
                 }
                 cboFileSpec1.Sorted = true;

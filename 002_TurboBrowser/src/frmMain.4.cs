@@ -74,7 +74,7 @@ namespace TurboBrowser
                         {
                             MessageBox.Show(e.Message.ToString() + "\r\r" + sLowerPaneFolder
                                + " will be disconnected.", "WARNING!",
-                               MessageBoxButtons.OK, MessageBoxIcon.Question);
+                               MessageBoxButtons.OK, MessageBoxIcon.Warning);
 
                             DisconnectMappedDrive(sLowerPaneFolder);
                         }
@@ -108,6 +108,7 @@ namespace TurboBrowser
                 if (bCancel)
                 {
                     bCancel = bRecursiveCall = false;
+                    this.Cursor = Cursors.Default;
                     return;
                 }
 
@@ -119,6 +120,7 @@ namespace TurboBrowser
                     || toolStripStatusLabel2.Text == "")
                 {
                     this.Cursor = Cursors.Default;
+                    bRecursiveCall = false;
                     return;
                 }
 
@@ -302,7 +304,9 @@ namespace TurboBrowser
 
                                 if (shinfo.hIcon != IntPtr.Zero)
                                 {
-                                    Icon iconForFile = Icon.FromHandle(shinfo.hIcon);
+                                    // The icon gets its own copy, so the shell's handle is destroyed.
+                                    Icon iconForFile = (Icon)Icon.FromHandle(shinfo.hIcon).Clone();
+                                    DestroyIcon(shinfo.hIcon);
                                     if (bShowFileSizeInBytes)
                                     {
                                         Files2.Add(new Files(iconForFile, fi.Name, fi.Length.ToString(),
@@ -332,7 +336,7 @@ namespace TurboBrowser
 
                                     if (toolStripProgressBar2.Value < toolStripProgressBar2.Maximum)
                                     {
-                                        toolStripProgressBar2.Value = fileEntries2.Length;
+                                        toolStripProgressBar2.Value = NumFiles;
                                     }
 
                                     Application.DoEvents();
@@ -363,9 +367,9 @@ namespace TurboBrowser
                     toolStripProgressBar2.Visible = false;
                     sw.Stop();
 
-                    // The "#,###" format prints 1234 as "1,234" but prints 0 as an empty string.
+                    // The "#,##0" format prints 1234 as "1,234" and 0 as "0".
                     // The milliseconds are scaled to seconds, e.g. 1234 ms gives 1.234.
-                    toolStripStatusLabel.Text = nResult.ToString("#,###") + " file(s) loaded in lower grid in "
+                    toolStripStatusLabel.Text = nResult.ToString("#,##0") + " file(s) loaded in lower grid in "
                     + (.001 * sw.ElapsedMilliseconds) + " second(s)";
                 }
                 cboFileSpec2.Sorted = true;

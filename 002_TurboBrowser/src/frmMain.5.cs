@@ -43,7 +43,8 @@ namespace TurboBrowser
 			sStr += "Last Accessed: " + oFile.LastAccessTime.ToString() + "\r";
 			// The "#,###" format prints nothing for zero, so an empty file shows "Size:  bytes";
 			// 1234567 shows "1,234,567".
-			sStr += "Size: " + oFile.Length.ToString("#,###") + " bytes\r";
+			// A folder or drive root has no file length and shows as empty too.
+			sStr += "Size: " + (oFile.Exists ? oFile.Length : 0).ToString("#,###") + " bytes\r";
 
 			if( oCFileInfo.FileAuthor != "")
 				sStr += "Author: " + oCFileInfo.FileAuthor + "\r";
@@ -200,6 +201,7 @@ namespace TurboBrowser
 						frmDisplayImage1.TopMost = true;
 						frmDisplayImage1.ShowDialog();
 						oBitmap.Dispose();
+						frmDisplayImage1.Dispose();
 					}
 					catch(System.Exception exc)
 					{
@@ -367,7 +369,8 @@ namespace TurboBrowser
 
 			if(e.Button == MouseButtons.Left && e.Clicks == 1) // single-click only!
 			{
-				treeView2.DoDragDrop(toolStripStatusLabel2.Text, DragDropEffects.Copy);
+				if(bEnableFolderDragDrop)
+					treeView2.DoDragDrop(toolStripStatusLabel2.Text, DragDropEffects.Copy);
 				_OrigMousePoint = e.Location;
 				treeView2.MouseMove += new MouseEventHandler(treeView2_MouseMove);
 				treeView2.MouseUp += new MouseEventHandler(treeView2_MouseUp);

@@ -82,8 +82,10 @@ namespace TurboBrowser
 
 					pr.Start();
 					// Blocks until cmd ends, so the pane state below is only rebuilt after the
-					// removal has run.
+					// removal has run; a failed removal goes to the error message below.
 					pr.WaitForExit();
+					if (pr.ExitCode != 0)
+						throw new IOException(toolStripStatusLabel1.Text + " could not be removed.");
 					pr.Close();
 				}
 
@@ -128,6 +130,9 @@ namespace TurboBrowser
 			catch (Exception ex)
 			{
 				MessageBox.Show(ex.Message, "UPPER FOLDER REMOVING ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				this.Text = sProgramName;
+				Flash(0);
+				this.Cursor = Cursors.Default;
 			}
 		}
 
@@ -163,6 +168,8 @@ namespace TurboBrowser
 
 					pr.Start();
 					pr.WaitForExit();
+					if (pr.ExitCode != 0)
+						throw new IOException(toolStripStatusLabel2.Text + " could not be removed.");
 					pr.Close();
 				}
 
@@ -202,6 +209,9 @@ namespace TurboBrowser
 			catch (Exception ex)
 			{
 				MessageBox.Show(ex.Message, "LOWER FOLDER REMOVING ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				this.Text = sProgramName;
+				Flash(0);
+				this.Cursor = Cursors.Default;
 			}
 		}
 
@@ -423,6 +433,7 @@ namespace TurboBrowser
 				{
 					Flash(1);
 					nFc = 0;
+					toolStripProgressBar2.Visible = false;
 					treeView1.Nodes.Clear();
 
 					fe.CreateTree(treeView1);
@@ -809,7 +820,7 @@ namespace TurboBrowser
 			WshShell = new WshShellClass();
 			// ".lnk" is appended to the chosen name. The shortcut is only written when Save is
 			// called.
-			IWshShortcut Shortcut = (IWshShortcut)WshShell.CreateShortcut(@"C:\Documents and Settings\" + sWhoAmi + @"\Desktop\" + sPgmName + ".lnk");
+			IWshShortcut Shortcut = (IWshShortcut)WshShell.CreateShortcut(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), sPgmName + ".lnk"));
 			Shortcut.TargetPath = saFn;
 			Shortcut.Description = sPgmName;
 			Shortcut.WorkingDirectory = saPath;

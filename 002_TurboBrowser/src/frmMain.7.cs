@@ -580,9 +580,12 @@ namespace TurboBrowser
     {
       if (e.KeyCode == Keys.Return)
       {
-        // Non-numeric text makes Convert.ToInt32 throw here. For 5000 the tooltip reads "5,000".
+        // Non-numeric text is ignored and the threshold kept. For 5000 the tooltip reads "5,000".
         // For 0, the "#,###" format yields an empty number.
-        lNumFilesToShow = Convert.ToInt32(toolStripTextBox1.Text);
+        int nThreshold;
+        if (!int.TryParse(toolStripTextBox1.Text, out nThreshold))
+          return;
+        lNumFilesToShow = nThreshold;
         toolStripTextBox1.ToolTipText = String.Format("Turbo mode threshold = {0} files", lNumFilesToShow.ToString("#,###"));
         hshCFGItems["Turbo Mode Threshold"] = toolStripTextBox1.Text;
       }
@@ -694,10 +697,11 @@ namespace TurboBrowser
     
     private void FolderMonitoring()
     {
-      // With monitoring disabled only the label is cleared. The watcher state is left as it was.
+      // With monitoring disabled the label is cleared and the watcher stopped.
       if (bDisableFolderMonitoring)
       {
         toolStripLabel2.Text = null;
+        fwatcher.EnableRaisingEvents = false;
         return;
       }
       if (Directory.Exists(hshCFGItems["Monitored Folder"].ToString()))
@@ -719,7 +723,11 @@ namespace TurboBrowser
       fwatcher.NotifyFilter = NotifyFilters.FileName | NotifyFilters.DirectoryName |
                               NotifyFilters.LastWrite | NotifyFilters.CreationTime;
 
-      // Add event handlers.
+      // Add event handlers, once: a handler added earlier is removed first.
+      fwatcher.Changed -= new FileSystemEventHandler(OnChanged);
+      fwatcher.Created -= new FileSystemEventHandler(OnCreated);
+      fwatcher.Deleted -= new FileSystemEventHandler(OnDeleted);
+      fwatcher.Renamed -= new RenamedEventHandler(OnRenamed);
       fwatcher.Changed += new FileSystemEventHandler(OnChanged);
       fwatcher.Created += new FileSystemEventHandler(OnCreated);
       fwatcher.Deleted += new FileSystemEventHandler(OnDeleted);

@@ -378,7 +378,11 @@ namespace TurboBrowser
             {
                 MessageBox.Show(ex.Message, "REPLICATING UPPER FOLDER ERROR", 
                     MessageBoxButtons.OK, MessageBoxIcon.Error);
+                fwatcher1.EnableRaisingEvents = true;
+                fwatcher2.EnableRaisingEvents = true;
             }
+            this.Text = sProgramName;
+            this.Cursor = Cursors.Default;
 
         }
 
@@ -420,7 +424,11 @@ namespace TurboBrowser
             {
                 MessageBox.Show(ex.Message, "REPLICATING LOWER FOLDER ERROR",
                     MessageBoxButtons.OK, MessageBoxIcon.Error);
+                fwatcher1.EnableRaisingEvents = true;
+                fwatcher2.EnableRaisingEvents = true;
             }
+            this.Text = sProgramName;
+            this.Cursor = Cursors.Default;
         }
 
         private void ejectDriveToolStripMenuItem1_Click(object sender, EventArgs e)
@@ -983,6 +991,9 @@ namespace TurboBrowser
                 {
                     MessageBox.Show(ex.Message, sBatchFile, 
                         MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    fwatcher1.EnableRaisingEvents = true;
+                    fwatcher2.EnableRaisingEvents = true;
+                    this.Cursor = Cursors.Default;
                 }
             }
         }

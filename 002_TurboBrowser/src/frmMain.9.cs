@@ -77,6 +77,9 @@ namespace TurboBrowser
                 catch (Exception ex)
                 {
                     MessageBox.Show(ex.Message, startPath, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    fwatcher1.EnableRaisingEvents = true;
+                    fwatcher2.EnableRaisingEvents = true;
+                    Cursor = Cursors.Default;
                 }
             }
         }

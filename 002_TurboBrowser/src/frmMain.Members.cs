@@ -56,6 +56,9 @@ namespace TurboBrowser
 		[DllImport("user32.dll")]
 		static extern bool FlashWindowEx(ref FLASHWINFO pwfi);
 
+		[DllImport("user32.dll")]
+		static extern bool DestroyIcon(IntPtr hIcon);
+
 		string InputBox(string sPrompt, string sDefault)
 		{
 			return Interaction.InputBox(sPrompt, sProgramName, sDefault, -1, -1);

@@ -128,6 +128,8 @@ namespace TurboBrowser
 			Activate();
 			TopMost = true;
 			BringToFront();
+			// Topmost only for the bring-to-front; other windows may cover it again afterwards.
+			TopMost = false;
 			// Dispose the timer.
 			timerBringToFront.Dispose();
 		}
@@ -180,6 +182,7 @@ namespace TurboBrowser
 			{
 				MessageBox.Show("This user's account does not have write access to the folder " + '"' + Application.StartupPath + '"' + ".\r\r" + "Please contact your system administrator to request write access to this folder.", "ERROR!");
 				Close();
+				return;
 			}
 
 			// On the first run the key did not exist, so sFirstRun was never read from the

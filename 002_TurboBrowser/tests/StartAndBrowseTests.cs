@@ -36,6 +36,7 @@ namespace TurboBrowser.Tests
                     Assert.Equal(Home, C<ToolStripStatusLabel>(f, "toolStripStatusLabel2").Text);
                     Assert.Equal(nFiles, C<DataGridView>(f, "dataGridView1").RowCount);
                     Assert.Equal(nFiles, C<DataGridView>(f, "dataGridView2").RowCount);
+                    Assert.False(f.TopMost);
                     f.Close();
                 });
             }
@@ -147,6 +148,8 @@ namespace TurboBrowser.Tests
 
                 ToolStripTextBox threshold = C<ToolStripTextBox>(f, "toolStripTextBox1");
                 threshold.Text = "1";
+                TB.Raise(threshold, "OnKeyDown", new KeyEventArgs(Keys.Return));
+                threshold.Text = "many";
                 TB.Raise(threshold, "OnKeyDown", new KeyEventArgs(Keys.Return));
                 Menu(f, "toolStripMenuItem78");
                 Assert.Contains(Path.Combine(dir, "a.txt"), Column(g1, 1).Select(n => n.Replace('\\', '/')));
@@ -270,6 +273,7 @@ namespace TurboBrowser.Tests
                 Menu(f, "toolStripStatusLabel");
                 Menu(f, "toolStripMenuItem78");
                 Assert.Equal(0, C<DataGridView>(f, "dataGridView1").RowCount);
+                Assert.Equal(Cursors.Default, f.Cursor);
                 Menu(f, "toolStripMenuItem78");
                 Assert.Equal(1, C<DataGridView>(f, "dataGridView1").RowCount);
                 f.Close();

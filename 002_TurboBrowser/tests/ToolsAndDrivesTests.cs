@@ -98,6 +98,25 @@ namespace TurboBrowser.Tests
                 Assert.Equal(new[] { a + "|" + a, b + "|" + a }, listed);
                 Assert.Empty(Directory.GetFiles(Path.Combine(Beside, "Bookmarks")));
                 f.Close();
+
+                // OK with no row chosen restores nothing, and a bookmark with a file missing leaves the live files.
+                File.WriteAllText(file, "0|" + a + "|" + a);
+                File.WriteAllText(Path.Combine(Beside, "Bookmarks", "TurboBrowser.0"), "x");
+                string live = Path.Combine(Beside, "TurboBrowser.cfg");
+                File.WriteAllText(live, "live");
+                frmBookmarks d = new frmBookmarks();
+                d.Show();
+                int boxes = TB.Modals.Count;
+                C<Button>(d, "btnOK").PerformClick();
+                TB.Pump(500);
+                Assert.Equal(boxes, TB.Modals.Count);
+                d = new frmBookmarks();
+                d.Show();
+                d.listView1.Items[0].Selected = true;
+                TB.Pump(500);
+                Assert.StartsWith("ERROR!|Could not find file", TB.Modals.Last());
+                Assert.Equal("live", File.ReadAllText(live));
+                File.Delete(live);
             });
         }
 
@@ -177,6 +196,19 @@ namespace TurboBrowser.Tests
                 TB.Raise(alert, "OnMouseDown", new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
                 Assert.StartsWith(Path.Combine(dir, "plan.doc") + "|", TB.Modals.Last());
                 Assert.Contains("\rAuthor: Ann Lee\rTitle: Plan\r", TB.Modals.Last());
+
+                // A folder made there has details too; turned off, monitoring reports nothing, and turned on again it
+                // handles each event once.
+                Directory.CreateDirectory(Path.Combine(dir, "sub"));
+                TB.Pump(2000);
+                TB.Raise(alert, "OnMouseDown", new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
+                Assert.StartsWith(Path.Combine(dir, "sub") + "|Creation Date: ", TB.Modals.Last());
+                Menu(f, "disableFolderMonitoringToolStripMenuItem");
+                File.WriteAllText(Path.Combine(dir, "off.txt"), "x");
+                TB.Pump(2000);
+                Assert.True(string.IsNullOrEmpty(alert.Text));
+                Menu(f, "disableFolderMonitoringToolStripMenuItem");
+                Assert.Single(Get<FileSystemEventHandler>(C<FileSystemWatcher>(f, "fwatcher"), "Created").GetInvocationList());
                 f.Close();
             });
         }
@@ -240,7 +272,7 @@ namespace TurboBrowser.Tests
         }
 
         [Fact]
-        public void Shortcuts_InThePaneFolderToAPickedFileAndOnTheDesktopEndingAtItsMissingFolder()
+        public void Shortcuts_InThePaneFolderToAPickedFileAndOnTheUsersDesktop()
         {
             string dir = Dir("links", "tool.txt");
             TB.UI(() =>
@@ -261,10 +293,13 @@ namespace TurboBrowser.Tests
                 Assert.Equal(new[] { "TargetPath=" + Path.Combine(dir, "tool.txt"), "Description=tool.txt", "WorkingDirectory=" + dir },
                     File.ReadAllLines(Path.Combine(dir, "Shortcut to tool.txt.lnk")));
 
+                // Mono finds the desktop folder through XDG_DESKTOP_DIR.
+                string desktop = Dir("desktop");
+                Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", desktop);
                 Select(C<DataGridView>(f, "dataGridView1"), "tool.txt");
-                Exception e = Record.Exception(() => Menu(f, "toolStripMenuItem14"));
-                Assert.IsType<DirectoryNotFoundException>(e);
-                Assert.Contains(@"C:\Documents and Settings\", e.Message.Replace('/', '\\'));
+                Menu(f, "toolStripMenuItem14");
+                Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", null);
+                Assert.True(File.Exists(Path.Combine(desktop, "Shortcut to tool.txt.lnk")));
                 f.Close();
             });
         }

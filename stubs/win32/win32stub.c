@@ -35,6 +35,12 @@ int FlashWindowEx(void *info)
     return 0;
 }
 
+/* The one blank icon above is shared by every call, so nothing is freed. */
+int DestroyIcon(void *icon)
+{
+    return 1;
+}
+
 unsigned SHEmptyRecycleBin(void *hwnd, const void *root, unsigned flags)
 {
     char args[16];
