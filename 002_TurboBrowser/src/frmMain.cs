@@ -182,7 +182,6 @@ namespace TurboBrowser
 			{
 				MessageBox.Show("This user's account does not have write access to the folder " + '"' + Application.StartupPath + '"' + ".\r\r" + "Please contact your system administrator to request write access to this folder.", "ERROR!");
 				Close();
-				return;
 			}
 
 			// On the first run the key did not exist, so sFirstRun was never read from the
