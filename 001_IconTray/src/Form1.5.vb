@@ -24,8 +24,9 @@ Partial Public Class Form1
         If lstCategories.SelectedIndex = -1 Then Exit Sub
         sWallPapers = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
 
-        ' This is a plain text replace, so every "Program Files" in the path is changed.
-        If b64bit Then sWallPapers = sWallPapers.Replace("Program Files", "Program Files (x86)")
+        ' This is a plain text replace, so every "Program Files\" in the path is changed; a path
+        ' already in "Program Files (x86)\" is left as it is.
+        If b64bit Then sWallPapers = sWallPapers.Replace("Program Files\", "Program Files (x86)\")
         If Not File.Exists(sWallPapers) Then  'check first for existence of file
             lstWallPapers.Items.Clear()
             Exit Sub
@@ -465,7 +466,7 @@ Partial Public Class Form1
             ' category. Exit Sub above skips that save, but a cancelled dialog or an error does
             ' not.
             sWallPapers = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
-            If b64bit Then sWallPapers = sWallPapers.Replace("Program Files", "Program Files (x86)")
+            If b64bit Then sWallPapers = sWallPapers.Replace("Program Files\", "Program Files (x86)\")
             OpenFileDialog1.Filter = "Supported Files|*.gif;*.jpg;*.bmp"
             If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                 If OpenFileDialog1.FileNames.Length > 0 Then

@@ -232,9 +232,9 @@ Partial Public Class Form1
         'SAVE WALLPAPER ITEMS
         If lstCategories.SelectedIndex <> -1 Then
             sWallPapers = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
-            ' When b64bit is set, "Program Files" in the path becomes "Program Files (x86)". Any
-            ' other path is left as it is.
-            If b64bit = True Then sWallPapers = sWallPapers.Replace("Program Files", "Program Files (x86)")
+            ' When b64bit is set, "Program Files\" in the path becomes "Program Files (x86)\". Any
+            ' other path, one already in "Program Files (x86)\" too, is left as it is.
+            If b64bit = True Then sWallPapers = sWallPapers.Replace("Program Files\", "Program Files (x86)\")
 
             SaveWallpapers()
         End If
@@ -285,7 +285,7 @@ Partial Public Class Form1
         If iAnswer = DialogResult.Yes Then ' Delete selected category ?
 
             Dim sFilePath As String = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
-            If b64bit = True Then sFilePath = sFilePath.Replace("Program Files", "Program Files (x86)")
+            If b64bit = True Then sFilePath = sFilePath.Replace("Program Files\", "Program Files (x86)\")
 
             Try
 
@@ -330,7 +330,7 @@ Partial Public Class Form1
                 For j = 0 To lstCategories.Items.Count - 1
 
                     Dim sFilePath As String = Application.StartupPath & "\" & lstCategories.Items(j) & ".dat"
-                    If b64bit = True Then sFilePath = sFilePath.Replace("Program Files", "Program Files (x86)")
+                    If b64bit = True Then sFilePath = sFilePath.Replace("Program Files\", "Program Files (x86)\")
 
                     'delete category listing 
                     File.Delete(sFilePath)
