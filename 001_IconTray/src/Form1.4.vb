@@ -215,13 +215,13 @@ Partial Public Class Form1
         Dim sTopPos As String = CStr(hshAppSettings("Settings_WindowsTop"))
         Dim sLeft As String = CStr(hshAppSettings("Settings_WindowsLeft"))
 
-        If sTopPos = "" Or sTopPos.StartsWith("-") Then
+        If sTopPos = "" OrElse sTopPos.StartsWith("-") Then
             Me.Top = 0
         Else
             Me.Top = Convert.ToInt16(sTopPos)
         End If
 
-        If sLeft = "" Or sLeft.StartsWith("-") Then
+        If sLeft = "" OrElse sLeft.StartsWith("-") Then
             Me.Left = 0
         Else
             Me.Left = Convert.ToInt16(sLeft)

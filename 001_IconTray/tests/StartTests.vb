@@ -27,6 +27,10 @@ Public Class StartTests
     Public Sub Form1LoadFillsCombosAndTrayIcons()
         Dim lib1 As New ZALDEMEX_Libary
         File.WriteAllLines(sAccountFile, {lib1.ENCRYPT("secret")})
+        'settings that hold no window position
+        Using fs As New FileStream(Path.Combine(Application.StartupPath, "IconTray.cfg"), FileMode.Create)
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, New Hashtable)
+        End Using
         Dim f As New Form1
         f.Show()
         Dim sBoot As String = File.ReadAllLines("/proc/stat").First(Function(s) s.StartsWith("btime")).Split(" "c)(1)
@@ -36,6 +40,7 @@ Public Class StartTests
         Assert.Equal(2, f.cboResizeMode.Items.Count)
         Assert.NotNull(f.nfiMonth.Icon)
         Assert.True(f.chkPasswordRequired.Checked)
+        Assert.Equal(New Point(0, 0), f.Location)
         f.MenuItem2.PerformClick()
         File.Delete(sAccountFile)
     End Sub
