@@ -27,6 +27,9 @@ Partial Public Class Form1
         ' This is a plain text replace, so every "Program Files\" in the path is changed; a path
         ' already in "Program Files (x86)\" is left as it is.
         If b64bit Then sWallPapers = sWallPapers.Replace("Program Files\", "Program Files (x86)\")
+        ' Emptied first, so a category with no file, an empty one or one that fails to load neither
+        ' shows nor later saves the wallpapers of the category loaded before.
+        ReDim arrImageList(-1)
         If Not File.Exists(sWallPapers) Then  'check first for existence of file
             lstWallPapers.Items.Clear()
             Exit Sub
@@ -35,7 +38,7 @@ Partial Public Class Form1
         Stream = New FileStream(sWallPapers, FileMode.Open)
         bf = New BinaryFormatter
         Try
-            ' An empty file leaves arrImageList holding whatever it held before.
+            ' An empty file leaves arrImageList empty.
             If Stream.Length <> 0 Then
                 arrImageList = CType(bf.Deserialize(Stream), String())
             End If

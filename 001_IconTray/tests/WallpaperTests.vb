@@ -26,6 +26,8 @@ Public Class WallpaperTests
         f.Button1.PerformClick()
         f.lstCategories.SelectedItem = "City"
         Assert.Empty(f.lstWallPapers.Items)
+        f.btnSelectFolder.PerformClick() 'cancelled: the list is saved as it is
+        Assert.Empty(Category("City"))
         qAnswers.Enqueue(Yes)
         f.btnClearCategories.PerformClick()
         Assert.False(File.Exists(Path.Combine(sDir, "Nature.dat")))
