@@ -278,6 +278,7 @@ Partial Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
         'delete selected category
+        If lstCategories.SelectedIndex = -1 Then Exit Sub
         Dim iAnswer As Integer = MessageBox.Show("Are you sure you want to delete """ & lstCategories.Items(lstCategories.SelectedIndex) & """", _
                                                       "REMOVE WALLPAPER CATEGORY", MessageBoxButtons.YesNo, _
                                                       MessageBoxIcon.Warning)
@@ -434,7 +435,8 @@ Partial Public Class Form1
     Private Sub lstWallPapers_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstWallPapers.SelectedIndexChanged
         'set to wallpaper if it's clicked on!
 
-        If bClick = False Then Exit Sub
+        ' Clearing the list while a wallpaper is selected raises this with nothing selected.
+        If bClick = False Or lstWallPapers.SelectedIndex = -1 Then Exit Sub
 
         lWallpaperPointer = lstWallPapers.SelectedIndex
         ' The count shown is 1-based: index 0 of 12 items shows "1 of 12".

@@ -32,6 +32,7 @@ Public Class WallpaperTests
         f.btnClearCategories.PerformClick()
         Assert.False(File.Exists(Path.Combine(sDir, "Nature.dat")))
         Assert.Empty(f.lstCategories.Items)
+        f.Button2.PerformClick() 'no category to remove
         Assert.Equal("Desktop Wallpaper Categories (0)", f.lblWallpaperCategories.Text)
     End Sub
 
