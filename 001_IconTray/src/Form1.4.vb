@@ -288,12 +288,13 @@ Partial Public Class Form1
 
 #Region " TimerSlideShow_Tick "
     Private Sub TimerSlideShow_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerSlideShow.Tick
-        DisplayImage.Close()
+        ' Neither is set yet when the show began at a missing wallpaper.
+        If Not DisplayImage Is Nothing Then DisplayImage.Close()
         If bSSCancel = True Then
             TimerSlideShow.Enabled = False
             bSlideShow = True
             lstWallPapers.SelectedIndex = lSSIndex
-            bm.Dispose()
+            If Not bm Is Nothing Then bm.Dispose()
             bSlideShow = False
         Else
             SlideShow()

@@ -540,10 +540,9 @@ Partial Public Class Form1
         Else
             MessageBox.Show("""" & lstWallPapers.Items(lSSIndex).ToString & """ not found!", "ERROR", MessageBoxButtons.OK, _
                             MessageBoxIcon.Error)
-            End
         End If
 
-        ' The index moves on after each slide and wraps to the first after the last.
+        ' The index moves on after each slide, a missing one too, and wraps to the first after the last.
         lSSIndex += 1
         If lSSIndex >= lstWallPapers.Items.Count Then lSSIndex = 0
 

@@ -133,6 +133,14 @@ Public Class WallpaperTests
         Assert.False(f.TimerSlideShow.Enabled)
         Assert.Equal(1, f.lstWallPapers.SelectedIndex)
         Assert.Equal(nPreviews, lstForms.Count)
+        File.Delete(Pic("b.bmp")) 'a missing wallpaper is told of and passed over
+        f.btnSlideShow.PerformClick()
+        f.TimerSlideShow.Stop()
+        Assert.Equal("""" & Pic("b.bmp") & """ not found!", lstSeen.Last())
+        Run("TimerSlideShow_Tick", f.TimerSlideShow, EventArgs.Empty)
+        Assert.StartsWith(Pic("c.gif") & " [", DisplayImage.lblFileName.Text)
+        Click(DisplayImage)
+        Run("TimerSlideShow_Tick", f.TimerSlideShow, EventArgs.Empty)
     End Sub
 
     <Fact>
