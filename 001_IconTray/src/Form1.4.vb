@@ -305,14 +305,15 @@ Partial Public Class Form1
 #Region " GetSystemUpTime "
     ' Procedure Uptime
     Public Function GetSystemUpTime() As TimeSpan
-        Dim PC As New Diagnostics.PerformanceCounter( _
+        Using PC As New Diagnostics.PerformanceCounter( _
         "System", "System Up Time")
 
-        PC.NextValue()
+            PC.NextValue()
 
-        ' Returns # of days, hours, minutes, seconds,  
-        ' milliseconds the system has been running. 
-        Return TimeSpan.FromSeconds(PC.NextValue())
+            ' Returns # of days, hours, minutes, seconds,  
+            ' milliseconds the system has been running. 
+            Return TimeSpan.FromSeconds(PC.NextValue())
+        End Using
     End Function
 #End Region
 
@@ -394,6 +395,7 @@ Partial Public Class Form1
                     sFilePath = imgPath & "DEC.ICO"
             End Select
             Dim icoMonth As Icon = New Icon(sFilePath)
+            nfiMonth.Icon.Dispose()
             nfiMonth.Icon = icoMonth
             icoMonth = Nothing
 
@@ -414,11 +416,13 @@ Partial Public Class Form1
                     sFilePath = imgPath & "Sat.ICO"
             End Select
             Dim icoDayOfWeek As Icon = New Icon(sFilePath)
+            nfiDayOfWeek.Icon.Dispose()
             nfiDayOfWeek.Icon = icoDayOfWeek
             icoDayOfWeek = Nothing
 
             sFilePath = imgPath & Date.Today.Day.ToString & ".ICO"
             Dim icoDateOfMonth As Icon = New Icon(sFilePath)
+            nfiDateOfMonth.Icon.Dispose()
             nfiDateOfMonth.Icon = icoDateOfMonth
             icoDateOfMonth = Nothing
         Catch exp As Exception

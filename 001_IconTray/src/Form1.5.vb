@@ -397,6 +397,7 @@ Partial Public Class Form1
         If chkAllowDuplicateWallpapers.Checked Then
             For Each sFile In sFileNames
                 lstWallPapers.Items.Add(sFile)
+                i += 1
                 ProgressBar1.Value = i
                 Application.DoEvents()
             Next

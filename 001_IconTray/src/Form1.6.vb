@@ -531,7 +531,7 @@ Partial Public Class Form1
             DisplayImage.lblFileName.Text = lstWallPapers.Items(lSSIndex).Substring( _
                                             lstWallPapers.Items(lSSIndex).LastIndexOf("\") + 1) & _
                                             " [" & bm.Width.ToString & " x " & bm.Height.ToString & "] (" & _
-                                            sGetFileSize(lFileSize) & ") {" & dCreationDate & "}" & " [" & Format(lSSIndex, "#,###") & " of " & Format(lstWallPapers.Items.Count, "#,###") & "]"
+                                            sGetFileSize(lFileSize) & ") {" & dCreationDate & "}" & " [" & Format(lSSIndex + 1, "#,###") & " of " & Format(lstWallPapers.Items.Count, "#,###") & "]"
             DisplayImage.pctImage.SizeMode = PictureBoxSizeMode.Zoom
 
             DisplayImage.Size = SystemInformation.PrimaryMonitorSize
@@ -769,7 +769,7 @@ Partial Public Class Form1
         ' after it are copied back unchanged.
         oWriter.WriteLine(CDSSLIB.ENCRYPT(sPWD))
         Dim c As Integer
-        For c = 1 To i
+        For c = 1 To i - 1
             oWriter.WriteLine(arrTextLines(c))
         Next
         oWriter.Flush()
