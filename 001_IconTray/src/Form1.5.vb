@@ -607,9 +607,11 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' The pointer wraps to 0 after the last item. With 5 items, 4 becomes 5 and then 0. It is
-    ''' stored as a string, matching the CStr/Convert.ToInt32 read in UpdateImages.
+    ''' stored as a string, matching the CStr/Convert.ToInt32 read in UpdateImages. With no
+    ''' wallpapers in the list nothing happens.
     ''' </summary>
     Private Sub TimerSetWallPaper()
+        If lstWallPapers.Items.Count = 0 Then Exit Sub
         lWallpaperPointer += 1
         If lWallpaperPointer >= lstWallPapers.Items.Count Then lWallpaperPointer = 0
         bClick = False
@@ -622,13 +624,14 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Nothing happens when the selected image file no longer exists. The helper receives the
-    ''' quoted image path and the ItemData of the selected resize mode.
+    ''' Nothing happens when no wallpaper is pointed at or the selected image file no longer
+    ''' exists. The helper receives the quoted image path and the ItemData of the selected resize
+    ''' mode.
     ''' </summary>
     Private Sub SetWallpaper()
         Dim sSWFile As String
         Dim sArgs As String
-        If IO.File.Exists(lstWallPapers.Items(CInt(lWallpaperPointer)).ToString) Then
+        If lWallpaperPointer < lstWallPapers.Items.Count AndAlso IO.File.Exists(lstWallPapers.Items(CInt(lWallpaperPointer)).ToString) Then
             sSWFile = sAppPath & "SetWallPaper.exe"
             sArgs = """" & lstWallPapers.Items(CInt(lWallpaperPointer)).ToString & """" & " " & cboResizeMode.Items(cboResizeMode.SelectedIndex).ItemData.ToString
             If Not IO.File.Exists(sSWFile) Then

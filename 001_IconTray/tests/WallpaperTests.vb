@@ -102,6 +102,9 @@ Public Class WallpaperTests
             Assert.Equal(p(1), f.aTimerDateTime.Interval)
             Assert.Equal(p(0), hshAppSettings("Settings_WallPaperInterval"))
         Next
+        Field("dtWP") = Now.AddSeconds(-100000) 'no wallpapers yet
+        Run("aTimerDateTime_Tick", f.aTimerDateTime, EventArgs.Empty)
+        f.btnSetWallPaper.PerformClick()
         Nature("a.jpg", "b.bmp")
         For Each p As Integer() In {({0, 100, 0}), ({1, 100000, 0}), ({3, 5, 0}), ({3, 10, 1})}
             f.lstWallPapers.SelectedIndex = 0
