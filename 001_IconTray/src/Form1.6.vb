@@ -496,6 +496,7 @@ Partial Public Class Form1
         'PLAY SLIDE SHOW FROM OUT OF SELECTECTED CATEGORY'S WALLPAPERS LIST
 
         '(6) PLAY SLIDE SHOW FROM SELECTECTED CATEGORY
+        If lstWallPapers.Items.Count = 0 Then Exit Sub
         bSSCancel = False
 
         'SLIDE SHOW TIMER
@@ -566,7 +567,8 @@ Partial Public Class Form1
 
     Private Sub btnDeleteFile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDeleteFile.Click
 
-        ' A wallpaper must be selected; SelectedItems(0) throws when none is.
+        ' A wallpaper must be selected; with none, nothing happens.
+        If lstWallPapers.SelectedIndex = -1 Then Exit Sub
         Dim iAnswer As Integer = MessageBox.Show("Are you sure you want to delete """ & lstWallPapers.SelectedItems(0).ToString & """ from your hard drive?", _
                                               "WARNING!", MessageBoxButtons.YesNo, _
                                               MessageBoxIcon.Warning)

@@ -58,6 +58,7 @@ Public Class WallpaperTests
         f.btnClearWallpapersList.PerformClick()
         Assert.Empty(f.lstWallPapers.Items)
         Assert.Equal(New String() {Nothing}, Category("Nature"))
+        f.btnDeleteFile.PerformClick() 'none selected
     End Sub
 
     <Fact>
@@ -117,6 +118,7 @@ Public Class WallpaperTests
 
     <Fact>
     Public Sub SlideShowShowsEachInTurnPastTheLastAndStopsOnAClick()
+        f.btnSlideShow.PerformClick() 'no wallpapers: no show
         Nature("a.jpg", "b.bmp", "c.gif")
         f.lstWallPapers.SelectedIndex = 2
         Dim nPreviews As Integer = lstForms.Count
