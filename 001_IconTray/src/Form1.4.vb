@@ -215,13 +215,13 @@ Partial Public Class Form1
         Dim sTopPos As String = CStr(hshAppSettings("Settings_WindowsTop"))
         Dim sLeft As String = CStr(hshAppSettings("Settings_WindowsLeft"))
 
-        If sTopPos = "" Or sTopPos.StartsWith("-") Then
+        If sTopPos = "" OrElse sTopPos.StartsWith("-") Then
             Me.Top = 0
         Else
             Me.Top = Convert.ToInt16(sTopPos)
         End If
 
-        If sLeft = "" Or sLeft.StartsWith("-") Then
+        If sLeft = "" OrElse sLeft.StartsWith("-") Then
             Me.Left = 0
         Else
             Me.Left = Convert.ToInt16(sLeft)
@@ -288,12 +288,13 @@ Partial Public Class Form1
 
 #Region " TimerSlideShow_Tick "
     Private Sub TimerSlideShow_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerSlideShow.Tick
-        DisplayImage.Close()
+        ' Neither is set yet when the show began at a missing wallpaper.
+        If Not DisplayImage Is Nothing Then DisplayImage.Close()
         If bSSCancel = True Then
             TimerSlideShow.Enabled = False
             bSlideShow = True
             lstWallPapers.SelectedIndex = lSSIndex
-            bm.Dispose()
+            If Not bm Is Nothing Then bm.Dispose()
             bSlideShow = False
         Else
             SlideShow()
@@ -304,14 +305,15 @@ Partial Public Class Form1
 #Region " GetSystemUpTime "
     ' Procedure Uptime
     Public Function GetSystemUpTime() As TimeSpan
-        Dim PC As New Diagnostics.PerformanceCounter( _
+        Using PC As New Diagnostics.PerformanceCounter( _
         "System", "System Up Time")
 
-        PC.NextValue()
+            PC.NextValue()
 
-        ' Returns # of days, hours, minutes, seconds,  
-        ' milliseconds the system has been running. 
-        Return TimeSpan.FromSeconds(PC.NextValue())
+            ' Returns # of days, hours, minutes, seconds,  
+            ' milliseconds the system has been running. 
+            Return TimeSpan.FromSeconds(PC.NextValue())
+        End Using
     End Function
 #End Region
 
@@ -393,6 +395,7 @@ Partial Public Class Form1
                     sFilePath = imgPath & "DEC.ICO"
             End Select
             Dim icoMonth As Icon = New Icon(sFilePath)
+            nfiMonth.Icon.Dispose()
             nfiMonth.Icon = icoMonth
             icoMonth = Nothing
 
@@ -413,11 +416,13 @@ Partial Public Class Form1
                     sFilePath = imgPath & "Sat.ICO"
             End Select
             Dim icoDayOfWeek As Icon = New Icon(sFilePath)
+            nfiDayOfWeek.Icon.Dispose()
             nfiDayOfWeek.Icon = icoDayOfWeek
             icoDayOfWeek = Nothing
 
             sFilePath = imgPath & Date.Today.Day.ToString & ".ICO"
             Dim icoDateOfMonth As Icon = New Icon(sFilePath)
+            nfiDateOfMonth.Icon.Dispose()
             nfiDateOfMonth.Icon = icoDateOfMonth
             icoDateOfMonth = Nothing
         Catch exp As Exception

@@ -24,8 +24,12 @@ Partial Public Class Form1
         If lstCategories.SelectedIndex = -1 Then Exit Sub
         sWallPapers = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
 
-        ' This is a plain text replace, so every "Program Files" in the path is changed.
-        If b64bit Then sWallPapers = sWallPapers.Replace("Program Files", "Program Files (x86)")
+        ' This is a plain text replace, so every "Program Files\" in the path is changed; a path
+        ' already in "Program Files (x86)\" is left as it is.
+        If b64bit Then sWallPapers = sWallPapers.Replace("Program Files\", "Program Files (x86)\")
+        ' Emptied first, so a category with no file, an empty one or one that fails to load neither
+        ' shows nor later saves the wallpapers of the category loaded before.
+        ReDim arrImageList(-1)
         If Not File.Exists(sWallPapers) Then  'check first for existence of file
             lstWallPapers.Items.Clear()
             Exit Sub
@@ -34,7 +38,7 @@ Partial Public Class Form1
         Stream = New FileStream(sWallPapers, FileMode.Open)
         bf = New BinaryFormatter
         Try
-            ' An empty file leaves arrImageList holding whatever it held before.
+            ' An empty file leaves arrImageList empty.
             If Stream.Length <> 0 Then
                 arrImageList = CType(bf.Deserialize(Stream), String())
             End If
@@ -393,6 +397,7 @@ Partial Public Class Form1
         If chkAllowDuplicateWallpapers.Checked Then
             For Each sFile In sFileNames
                 lstWallPapers.Items.Add(sFile)
+                i += 1
                 ProgressBar1.Value = i
                 Application.DoEvents()
             Next
@@ -465,7 +470,7 @@ Partial Public Class Form1
             ' category. Exit Sub above skips that save, but a cancelled dialog or an error does
             ' not.
             sWallPapers = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
-            If b64bit Then sWallPapers = sWallPapers.Replace("Program Files", "Program Files (x86)")
+            If b64bit Then sWallPapers = sWallPapers.Replace("Program Files\", "Program Files (x86)\")
             OpenFileDialog1.Filter = "Supported Files|*.gif;*.jpg;*.bmp"
             If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                 If OpenFileDialog1.FileNames.Length > 0 Then
@@ -602,9 +607,11 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' The pointer wraps to 0 after the last item. With 5 items, 4 becomes 5 and then 0. It is
-    ''' stored as a string, matching the CStr/Convert.ToInt32 read in UpdateImages.
+    ''' stored as a string, matching the CStr/Convert.ToInt32 read in UpdateImages. With no
+    ''' wallpapers in the list nothing happens.
     ''' </summary>
     Private Sub TimerSetWallPaper()
+        If lstWallPapers.Items.Count = 0 Then Exit Sub
         lWallpaperPointer += 1
         If lWallpaperPointer >= lstWallPapers.Items.Count Then lWallpaperPointer = 0
         bClick = False
@@ -617,13 +624,14 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Nothing happens when the selected image file no longer exists. The helper receives the
-    ''' quoted image path and the ItemData of the selected resize mode.
+    ''' Nothing happens when no wallpaper is pointed at or the selected image file no longer
+    ''' exists. The helper receives the quoted image path and the ItemData of the selected resize
+    ''' mode.
     ''' </summary>
     Private Sub SetWallpaper()
         Dim sSWFile As String
         Dim sArgs As String
-        If IO.File.Exists(lstWallPapers.Items(CInt(lWallpaperPointer)).ToString) Then
+        If lWallpaperPointer < lstWallPapers.Items.Count AndAlso IO.File.Exists(lstWallPapers.Items(CInt(lWallpaperPointer)).ToString) Then
             sSWFile = sAppPath & "SetWallPaper.exe"
             sArgs = """" & lstWallPapers.Items(CInt(lWallpaperPointer)).ToString & """" & " " & cboResizeMode.Items(cboResizeMode.SelectedIndex).ItemData.ToString
             If Not IO.File.Exists(sSWFile) Then

@@ -232,9 +232,9 @@ Partial Public Class Form1
         'SAVE WALLPAPER ITEMS
         If lstCategories.SelectedIndex <> -1 Then
             sWallPapers = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
-            ' When b64bit is set, "Program Files" in the path becomes "Program Files (x86)". Any
-            ' other path is left as it is.
-            If b64bit = True Then sWallPapers = sWallPapers.Replace("Program Files", "Program Files (x86)")
+            ' When b64bit is set, "Program Files\" in the path becomes "Program Files (x86)\". Any
+            ' other path, one already in "Program Files (x86)\" too, is left as it is.
+            If b64bit = True Then sWallPapers = sWallPapers.Replace("Program Files\", "Program Files (x86)\")
 
             SaveWallpapers()
         End If
@@ -278,6 +278,7 @@ Partial Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
         'delete selected category
+        If lstCategories.SelectedIndex = -1 Then Exit Sub
         Dim iAnswer As Integer = MessageBox.Show("Are you sure you want to delete """ & lstCategories.Items(lstCategories.SelectedIndex) & """", _
                                                       "REMOVE WALLPAPER CATEGORY", MessageBoxButtons.YesNo, _
                                                       MessageBoxIcon.Warning)
@@ -285,7 +286,7 @@ Partial Public Class Form1
         If iAnswer = DialogResult.Yes Then ' Delete selected category ?
 
             Dim sFilePath As String = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
-            If b64bit = True Then sFilePath = sFilePath.Replace("Program Files", "Program Files (x86)")
+            If b64bit = True Then sFilePath = sFilePath.Replace("Program Files\", "Program Files (x86)\")
 
             Try
 
@@ -330,7 +331,7 @@ Partial Public Class Form1
                 For j = 0 To lstCategories.Items.Count - 1
 
                     Dim sFilePath As String = Application.StartupPath & "\" & lstCategories.Items(j) & ".dat"
-                    If b64bit = True Then sFilePath = sFilePath.Replace("Program Files", "Program Files (x86)")
+                    If b64bit = True Then sFilePath = sFilePath.Replace("Program Files\", "Program Files (x86)\")
 
                     'delete category listing 
                     File.Delete(sFilePath)
@@ -434,7 +435,8 @@ Partial Public Class Form1
     Private Sub lstWallPapers_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstWallPapers.SelectedIndexChanged
         'set to wallpaper if it's clicked on!
 
-        If bClick = False Then Exit Sub
+        ' Clearing the list while a wallpaper is selected raises this with nothing selected.
+        If bClick = False Or lstWallPapers.SelectedIndex = -1 Then Exit Sub
 
         lWallpaperPointer = lstWallPapers.SelectedIndex
         ' The count shown is 1-based: index 0 of 12 items shows "1 of 12".
@@ -494,6 +496,7 @@ Partial Public Class Form1
         'PLAY SLIDE SHOW FROM OUT OF SELECTECTED CATEGORY'S WALLPAPERS LIST
 
         '(6) PLAY SLIDE SHOW FROM SELECTECTED CATEGORY
+        If lstWallPapers.Items.Count = 0 Then Exit Sub
         bSSCancel = False
 
         'SLIDE SHOW TIMER
@@ -529,7 +532,7 @@ Partial Public Class Form1
             DisplayImage.lblFileName.Text = lstWallPapers.Items(lSSIndex).Substring( _
                                             lstWallPapers.Items(lSSIndex).LastIndexOf("\") + 1) & _
                                             " [" & bm.Width.ToString & " x " & bm.Height.ToString & "] (" & _
-                                            sGetFileSize(lFileSize) & ") {" & dCreationDate & "}" & " [" & Format(lSSIndex, "#,###") & " of " & Format(lstWallPapers.Items.Count, "#,###") & "]"
+                                            sGetFileSize(lFileSize) & ") {" & dCreationDate & "}" & " [" & Format(lSSIndex + 1, "#,###") & " of " & Format(lstWallPapers.Items.Count, "#,###") & "]"
             DisplayImage.pctImage.SizeMode = PictureBoxSizeMode.Zoom
 
             DisplayImage.Size = SystemInformation.PrimaryMonitorSize
@@ -538,10 +541,9 @@ Partial Public Class Form1
         Else
             MessageBox.Show("""" & lstWallPapers.Items(lSSIndex).ToString & """ not found!", "ERROR", MessageBoxButtons.OK, _
                             MessageBoxIcon.Error)
-            End
         End If
 
-        ' The index moves on after each slide and wraps to the first after the last.
+        ' The index moves on after each slide, a missing one too, and wraps to the first after the last.
         lSSIndex += 1
         If lSSIndex >= lstWallPapers.Items.Count Then lSSIndex = 0
 
@@ -565,7 +567,8 @@ Partial Public Class Form1
 
     Private Sub btnDeleteFile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDeleteFile.Click
 
-        ' A wallpaper must be selected; SelectedItems(0) throws when none is.
+        ' A wallpaper must be selected; with none, nothing happens.
+        If lstWallPapers.SelectedIndex = -1 Then Exit Sub
         Dim iAnswer As Integer = MessageBox.Show("Are you sure you want to delete """ & lstWallPapers.SelectedItems(0).ToString & """ from your hard drive?", _
                                               "WARNING!", MessageBoxButtons.YesNo, _
                                               MessageBoxIcon.Warning)
@@ -768,7 +771,7 @@ Partial Public Class Form1
         ' after it are copied back unchanged.
         oWriter.WriteLine(CDSSLIB.ENCRYPT(sPWD))
         Dim c As Integer
-        For c = 1 To i
+        For c = 1 To i - 1
             oWriter.WriteLine(arrTextLines(c))
         Next
         oWriter.Flush()

@@ -26,10 +26,13 @@ Public Class WallpaperTests
         f.Button1.PerformClick()
         f.lstCategories.SelectedItem = "City"
         Assert.Empty(f.lstWallPapers.Items)
+        f.btnSelectFolder.PerformClick() 'cancelled: the list is saved as it is
+        Assert.Empty(Category("City"))
         qAnswers.Enqueue(Yes)
         f.btnClearCategories.PerformClick()
         Assert.False(File.Exists(Path.Combine(sDir, "Nature.dat")))
         Assert.Empty(f.lstCategories.Items)
+        f.Button2.PerformClick() 'no category to remove
         Assert.Equal("Desktop Wallpaper Categories (0)", f.lblWallpaperCategories.Text)
     End Sub
 
@@ -55,6 +58,7 @@ Public Class WallpaperTests
         f.btnClearWallpapersList.PerformClick()
         Assert.Empty(f.lstWallPapers.Items)
         Assert.Equal(New String() {Nothing}, Category("Nature"))
+        f.btnDeleteFile.PerformClick() 'none selected
     End Sub
 
     <Fact>
@@ -99,6 +103,9 @@ Public Class WallpaperTests
             Assert.Equal(p(1), f.aTimerDateTime.Interval)
             Assert.Equal(p(0), hshAppSettings("Settings_WallPaperInterval"))
         Next
+        Field("dtWP") = Now.AddSeconds(-100000) 'no wallpapers yet
+        Run("aTimerDateTime_Tick", f.aTimerDateTime, EventArgs.Empty)
+        f.btnSetWallPaper.PerformClick()
         Nature("a.jpg", "b.bmp")
         For Each p As Integer() In {({0, 100, 0}), ({1, 100000, 0}), ({3, 5, 0}), ({3, 10, 1})}
             f.lstWallPapers.SelectedIndex = 0
@@ -111,6 +118,7 @@ Public Class WallpaperTests
 
     <Fact>
     Public Sub SlideShowShowsEachInTurnPastTheLastAndStopsOnAClick()
+        f.btnSlideShow.PerformClick() 'no wallpapers: no show
         Nature("a.jpg", "b.bmp", "c.gif")
         f.lstWallPapers.SelectedIndex = 2
         Dim nPreviews As Integer = lstForms.Count
@@ -130,6 +138,14 @@ Public Class WallpaperTests
         Assert.False(f.TimerSlideShow.Enabled)
         Assert.Equal(1, f.lstWallPapers.SelectedIndex)
         Assert.Equal(nPreviews, lstForms.Count)
+        File.Delete(Pic("b.bmp")) 'a missing wallpaper is told of and passed over
+        f.btnSlideShow.PerformClick()
+        f.TimerSlideShow.Stop()
+        Assert.Equal("""" & Pic("b.bmp") & """ not found!", lstSeen.Last())
+        Run("TimerSlideShow_Tick", f.TimerSlideShow, EventArgs.Empty)
+        Assert.StartsWith(Pic("c.gif") & " [", DisplayImage.lblFileName.Text)
+        Click(DisplayImage)
+        Run("TimerSlideShow_Tick", f.TimerSlideShow, EventArgs.Empty)
     End Sub
 
     <Fact>
