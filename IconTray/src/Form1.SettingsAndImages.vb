@@ -569,13 +569,13 @@ Partial Public Class Form1
         If sFontName = Nothing Then sFontName = "Arial"
         If fFontSize = 0 Then fFontSize = 10
         If bFontBold And bFontItalic Then
-            lstWallPapers.Font = New Font(sFontName, CSng(fFontSize), FontStyle.Bold Or FontStyle.Italic)
+            lstWallPapers.Font = New Font(sFontName, fFontSize, FontStyle.Bold Or FontStyle.Italic)
         ElseIf bFontBold Then
-            lstWallPapers.Font = New Font(sFontName, CSng(fFontSize), FontStyle.Bold)
+            lstWallPapers.Font = New Font(sFontName, fFontSize, FontStyle.Bold)
         ElseIf bFontItalic Then
-            lstWallPapers.Font = New Font(sFontName, CSng(fFontSize), FontStyle.Italic)
+            lstWallPapers.Font = New Font(sFontName, fFontSize, FontStyle.Italic)
         Else
-            lstWallPapers.Font = New Font(sFontName, CSng(fFontSize))
+            lstWallPapers.Font = New Font(sFontName, fFontSize)
         End If
     End Sub
 
