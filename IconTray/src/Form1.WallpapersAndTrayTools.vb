@@ -356,8 +356,7 @@ Partial Public Class Form1
 
     Private Function sCategoriesCount() As String
 
-        Dim sCategories As String = "Desktop Wallpaper Categories (" & lstCategories.Items.Count.ToString & ")"
-        Return sCategories
+        Return "Desktop Wallpaper Categories (" & lstCategories.Items.Count.ToString & ")"
 
     End Function
 
