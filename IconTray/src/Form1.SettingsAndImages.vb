@@ -110,7 +110,6 @@ Partial Public Class Form1
         hshAppSettings("Calendar_WindowsLeft") = 100
         hshAppSettings("Calendar_WindowsTop") = 100
         hshAppSettings("Settings_SlideShowInterval") = 1
-        sVersion = sVersion
     End Sub
 
     ''' <summary>
