@@ -715,12 +715,12 @@ Partial Public Class Form1
             Dim oReader As StreamReader = Nothing
             Try
                 oReader = File.OpenText(sAccountFile)
-                Dim sPeekChar As String = oReader.ReadLine()
+                Dim sFirstLine As String = oReader.ReadLine()
                 ' In VB a string compared with Nothing also equals "", so an empty first line
                 ' returns Nothing here just like an empty file.
-                If sPeekChar = Nothing Then Return Nothing
-                If sPeekChar.Length > 0 Then
-                    Return sPeekChar
+                If sFirstLine = Nothing Then Return Nothing
+                If sFirstLine.Length > 0 Then
+                    Return sFirstLine
                 End If
 
             Catch ex As SystemException
