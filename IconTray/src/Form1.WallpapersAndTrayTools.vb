@@ -182,27 +182,27 @@ Partial Public Class Form1
                 ProgressBar1.Value = 1
                 ProgressBar1.Visible = True
 
-                Dim UserImagesFolder As IO.FileInfo
+                Dim fiFile As IO.FileInfo
 
                 'find all image files
                 bClick = False
-                For Each UserImagesFolder In diWallpapers.GetFiles
+                For Each fiFile In diWallpapers.GetFiles
 
                     ' The extension is upper-cased so ".jpg" and ".JPG" both match. Only .JPG,
                     ' .BMP and .GIF are imported, so ".jpeg" and ".png" files are skipped.
-                    If UserImagesFolder.Extension.ToUpper = ".JPG" Or _
-                    UserImagesFolder.Extension.ToUpper = ".BMP" Or _
-                    UserImagesFolder.Extension.ToUpper = ".GIF" Then
+                    If fiFile.Extension.ToUpper = ".JPG" Or _
+                    fiFile.Extension.ToUpper = ".BMP" Or _
+                    fiFile.Extension.ToUpper = ".GIF" Then
 
                         'load image file
                         If chkAllowDuplicateWallpapers.Checked = True Then 'allow files to be uploaded
-                            lstWallPapers.Items.Add(sDir & UserImagesFolder.Name)
+                            lstWallPapers.Items.Add(sDir & fiFile.Name)
                             iCount += 1
                         Else 'don't allow duplicate files
                             ' The duplicate test compares the exact full-path text, so the same
                             ' file written with different letter case is added twice.
-                            If lstWallPapers.Items.Contains(sDir & UserImagesFolder.Name) = False Then
-                                lstWallPapers.Items.Add(sDir & UserImagesFolder.Name)
+                            If lstWallPapers.Items.Contains(sDir & fiFile.Name) = False Then
+                                lstWallPapers.Items.Add(sDir & fiFile.Name)
                                 iCount += 1
                             End If
                         End If
