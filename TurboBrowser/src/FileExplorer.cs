@@ -56,7 +56,3 @@ namespace TurboBrowser
 		}
 	}
 }
-
-// Imported by frmMain.2.cs and frmMain.6.cs (the shell's COM types); no member is used.
-namespace ShellBasics { }
-namespace Shell32 { }

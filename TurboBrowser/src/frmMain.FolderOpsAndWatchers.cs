@@ -3,7 +3,6 @@ using System.IO;
 using System.Windows.Forms;
 using System.Drawing;
 using System.Diagnostics;
-using Shell32;
 using IWshRuntimeLibrary;
 using System.Security.Principal;
 using System.Timers;
