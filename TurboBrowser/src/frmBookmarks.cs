@@ -110,7 +110,7 @@ namespace TurboBrowser
             }
             catch (Exception err)
             {
-                MessageBox.Show(err.Message.ToString(), "ERROR!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                MessageBox.Show(err.Message, "ERROR!", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
             // The dialog closes whether the restore succeeded or failed.
             Close();
@@ -138,7 +138,7 @@ namespace TurboBrowser
             }
             catch (Exception err)
             {
-                MessageBox.Show(err.Message.ToString(), "ERROR!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                MessageBox.Show(err.Message, "ERROR!", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
             Close();
         }

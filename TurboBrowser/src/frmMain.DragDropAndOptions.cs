@@ -862,8 +862,8 @@ namespace TurboBrowser
 			{
 				// Errors whose message ends in "is denied." are skipped silently; whatever was
 				// summed before the error is still returned.
-				if(exc.Message.ToString().EndsWith("is denied.") == false)
-					MessageBox.Show(exc.Message.ToString(), "ERROR! (lCalculateDirectorySize)",
+				if(exc.Message.EndsWith("is denied.") == false)
+					MessageBox.Show(exc.Message, "ERROR! (lCalculateDirectorySize)",
 					MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 
@@ -965,7 +965,7 @@ namespace TurboBrowser
 				}
 				catch(System.Exception exc)
 				{
-					MessageBox.Show(exc.Message.ToString(), String.Format("Drive {0} error!", oDrive),
+					MessageBox.Show(exc.Message, String.Format("Drive {0} error!", oDrive),
 						MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				}
 			}

@@ -31,7 +31,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					String s = ex.Message.ToString();
+					String s = ex.Message;
 					MessageBox.Show(s, string.Format("Drive {0} error!", d), MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				}
 
@@ -111,7 +111,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					string s = ex.Message.ToString();
+					string s = ex.Message;
 					MessageBox.Show(s, "ERROR SAVING TREEVIEW1", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 
@@ -195,7 +195,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					string s = ex.Message.ToString();
+					string s = ex.Message;
 					MessageBox.Show(s, "ERROR SAVING TREEVIEW2", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 
@@ -376,7 +376,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				return false;
 			}
@@ -665,7 +665,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "ERROR (toolStripMenuItem10_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
@@ -683,7 +683,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "ERROR (toolStripMenuItem11_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
@@ -870,7 +870,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "Error Renaming File!", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 			PopulateGridView1();
@@ -919,7 +919,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "Error Renaming File!", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 			PopulateGridView2();
@@ -960,7 +960,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "ERROR (toolStripMenuItem18_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
@@ -981,7 +981,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "ERROR (toolStripMenuItem19_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
@@ -1004,7 +1004,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "ERROR (toolStripMenuItem27_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
@@ -1027,7 +1027,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message.ToString();
+				String s = ex.Message;
 				MessageBox.Show(s, "ERROR (toolStripMenuItem28_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}

@@ -65,14 +65,14 @@ namespace TurboBrowser
                 {
                     // "The device is not ready"
                     // "The network name cannot be found"
-                    if (!e.Message.ToString().ToLower().StartsWith("the device is not ready"))
+                    if (!e.Message.ToLower().StartsWith("the device is not ready"))
                     {
                         // A length of 3 means a drive root such as "Z:\", so an unreachable mapped
                         // drive is offered for disconnection.
                         if (sLowerPaneFolder.Length == 3
-                            && e.Message.ToString().StartsWith("The network name cannot be found"))
+                            && e.Message.StartsWith("The network name cannot be found"))
                         {
-                            MessageBox.Show(e.Message.ToString() + "\r\r" + sLowerPaneFolder
+                            MessageBox.Show(e.Message + "\r\r" + sLowerPaneFolder
                                + " will be disconnected.", "WARNING!",
                                MessageBoxButtons.OK, MessageBoxIcon.Warning);
 
@@ -80,12 +80,12 @@ namespace TurboBrowser
                         }
 						else
 						{
-						    MessageBox.Show(e.Message.ToString(), "ERROR!",
+						    MessageBox.Show(e.Message, "ERROR!",
                                 MessageBoxButtons.OK, MessageBoxIcon.Warning);
                         }
 
 
-                        if (e.Message.ToString().StartsWith("The network path was not found."))
+                        if (e.Message.StartsWith("The network path was not found."))
                         {
                             // The first two characters of the status label give the drive letter,
                             // e.g. "Z:\Data" gives "Z:".
@@ -665,7 +665,7 @@ namespace TurboBrowser
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ex.Message.ToString(), "ERROR SAVING TREEVIEW1", MessageBoxButtons.OK,
+                MessageBox.Show(ex.Message, "ERROR SAVING TREEVIEW1", MessageBoxButtons.OK,
                                MessageBoxIcon.Error);
             }
 
@@ -688,7 +688,7 @@ namespace TurboBrowser
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ex.Message.ToString(), "ERROR SAVING TREEVIEW2", MessageBoxButtons.OK,
+                MessageBox.Show(ex.Message, "ERROR SAVING TREEVIEW2", MessageBoxButtons.OK,
                                MessageBoxIcon.Error);
             }
         }
@@ -808,7 +808,7 @@ namespace TurboBrowser
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ex.Message.ToString(),"ERROR",
+                MessageBox.Show(ex.Message,"ERROR",
                                  MessageBoxButtons.OK,
                                  MessageBoxIcon.Error);
                 if (bQuit)
@@ -919,7 +919,7 @@ namespace TurboBrowser
                 }
                 catch (Exception ex)
                 {
-                    MessageBox.Show(ex.Message.ToString(), "ERROR",
+                    MessageBox.Show(ex.Message, "ERROR",
                                      MessageBoxButtons.OK,
                                      MessageBoxIcon.Error);
                     if (bQuit)

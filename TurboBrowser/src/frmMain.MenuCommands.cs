@@ -526,7 +526,7 @@ namespace TurboBrowser
       }
       catch (System.Exception ex)
       {
-        MessageBox.Show(ex.Message.ToString(), "Error Renaming Folder!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+        MessageBox.Show(ex.Message, "Error Renaming Folder!", MessageBoxButtons.OK, MessageBoxIcon.Error);
       }
     }
     private void toolStripMenuItem48_Click(object sender, EventArgs e)

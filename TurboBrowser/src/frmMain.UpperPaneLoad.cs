@@ -375,11 +375,11 @@ namespace TurboBrowser
                     // The checks match English message text. A "device is not ready" error is
                     // ignored and the fill goes on with whatever fileEntries1 already holds. Any
                     // other error ends the program.
-                    if (!e.Message.ToString().ToLower().StartsWith("the device is not ready"))
+                    if (!e.Message.ToLower().StartsWith("the device is not ready"))
                     {
                         // A length of 3 is a bare drive root such as "X:\".
                         if (sUpperPaneFolder.Length == 3 &&
-                            e.Message.ToString().StartsWith("The network name cannot be found"))
+                            e.Message.StartsWith("The network name cannot be found"))
                         {
                             MessageBox.Show(e.Message + "\r\r" + sUpperPaneFolder +
                                             " will be disconnected.", "WARNING!", MessageBoxButtons.OK,

@@ -228,7 +228,7 @@ namespace TurboBrowser
                 hshCFGItems["Upper Pane Left Pane Width"] = "300";
                 hshCFGItems["Lower Pane Left Pane Width"] = "300";
                 hshCFGItems["Turbo Mode Threshold"] = "1000";
-				hshCFGItems["Monitored Folder"] = Application.StartupPath.ToString();
+				hshCFGItems["Monitored Folder"] = Application.StartupPath;
 				hshCFGItems["Disable Folder Monitoring"] = "true";
 				hshCFGItems["Move Deleted Files To Recycle Bin"] = "true";
 				hshCFGItems["Recycle Bin Delete Confirmation"] = "true";
@@ -553,7 +553,7 @@ namespace TurboBrowser
 				// the next start, which reads "Upper Pane Folder" during load, does not try the
 				// same folder again. Any other error is shown, and loading goes on with this
 				// watcher off.
-				if(ex.Message.ToString().StartsWith ("Error reading"))
+				if(ex.Message.StartsWith ("Error reading"))
 				{
 					Restart ();
 					hshCFGItems["Upper Pane Folder"] = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
@@ -561,7 +561,7 @@ namespace TurboBrowser
 					System.IO.File.Delete (sNodes1FileName);
 					Environment.Exit (0);
 				}
-				MessageBox.Show(ex.Message.ToString (), "UPPER PANE FOLDER ERROR!", MessageBoxButtons.OK,MessageBoxIcon.Stop );
+				MessageBox.Show(ex.Message, "UPPER PANE FOLDER ERROR!", MessageBoxButtons.OK,MessageBoxIcon.Stop );
 			}
 
 			try
@@ -573,7 +573,7 @@ namespace TurboBrowser
 			{
 				// This is the same reset as the upper pane, applied to "Lower Pane Folder" and
 				// Nodes2.txt.
-				if(ex.Message.ToString().StartsWith ("Error reading"))
+				if(ex.Message.StartsWith ("Error reading"))
 				{
 					Restart ();
 					hshCFGItems["Lower Pane Folder"] = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile);
@@ -581,7 +581,7 @@ namespace TurboBrowser
 					System.IO.File.Delete (sNodes2FileName);
 					Environment.Exit (0);
 				}
-			MessageBox.Show(ex.Message.ToString (), "LOWER PANE FOLDER ERROR!", MessageBoxButtons.OK,MessageBoxIcon.Stop );
+			MessageBox.Show(ex.Message, "LOWER PANE FOLDER ERROR!", MessageBoxButtons.OK,MessageBoxIcon.Stop );
 			}
 
 			try
