@@ -31,8 +31,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					String s = ex.Message;
-					MessageBox.Show(s, string.Format("Drive {0} error!", d), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+					MessageBox.Show(ex.Message, string.Format("Drive {0} error!", d), MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				}
 
 			}
@@ -111,8 +110,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					string s = ex.Message;
-					MessageBox.Show(s, "ERROR SAVING TREEVIEW1", MessageBoxButtons.OK, MessageBoxIcon.Error);
+					MessageBox.Show(ex.Message, "ERROR SAVING TREEVIEW1", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 
 				SaveSettings();
@@ -195,8 +193,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					string s = ex.Message;
-					MessageBox.Show(s, "ERROR SAVING TREEVIEW2", MessageBoxButtons.OK, MessageBoxIcon.Error);
+					MessageBox.Show(ex.Message, "ERROR SAVING TREEVIEW2", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 
 				SaveSettings();
@@ -301,8 +298,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					string s = ex.Message;
-					MessageBox.Show(s, "COPY TO LOWER FOLDER ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
+					MessageBox.Show(ex.Message, "COPY TO LOWER FOLDER ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 			}
 			this.Text = sProgramName;
@@ -376,8 +372,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+				MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				return false;
 			}
 			return true;
@@ -442,8 +437,7 @@ namespace TurboBrowser
 				}
 				catch (Exception ex)
 				{
-					string s = ex.Message;
-					MessageBox.Show(s, "COPY TO UPPER FOLDER ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
+					MessageBox.Show(ex.Message, "COPY TO UPPER FOLDER ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 			}
 			this.Text = sProgramName;
@@ -665,8 +659,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "ERROR (toolStripMenuItem10_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "ERROR (toolStripMenuItem10_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 
@@ -683,8 +676,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "ERROR (toolStripMenuItem11_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "ERROR (toolStripMenuItem11_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 
@@ -870,8 +862,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "Error Renaming File!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "Error Renaming File!", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 			PopulateGridView1();
 		}
@@ -919,8 +910,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "Error Renaming File!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "Error Renaming File!", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 			PopulateGridView2();
 		}
@@ -960,8 +950,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "ERROR (toolStripMenuItem18_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "ERROR (toolStripMenuItem18_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 
@@ -981,8 +970,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "ERROR (toolStripMenuItem19_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "ERROR (toolStripMenuItem19_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 
@@ -1004,8 +992,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "ERROR (toolStripMenuItem27_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "ERROR (toolStripMenuItem27_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 
@@ -1027,8 +1014,7 @@ namespace TurboBrowser
 			}
 			catch (Exception ex)
 			{
-				String s = ex.Message;
-				MessageBox.Show(s, "ERROR (toolStripMenuItem28_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
+				MessageBox.Show(ex.Message, "ERROR (toolStripMenuItem28_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 	}
