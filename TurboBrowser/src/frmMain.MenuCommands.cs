@@ -57,7 +57,7 @@ namespace TurboBrowser
       }
       else
       {
-        wshShorcut = (IWshShortcut)WshShell.CreateShortcut(toolStripStatusLabel1.Text + (String)"\\" +
+        wshShorcut = (IWshShortcut)WshShell.CreateShortcut(toolStripStatusLabel1.Text + "\\" +
                                                            sShortcut + ".lnk");
       }
       // Trgetpath points to the file or folder to which the shortcut points.
@@ -111,7 +111,7 @@ namespace TurboBrowser
       }
       else
       {
-        wshShorcut = (IWshShortcut)WshShell.CreateShortcut(toolStripStatusLabel2.Text + (String)"\\" +
+        wshShorcut = (IWshShortcut)WshShell.CreateShortcut(toolStripStatusLabel2.Text + "\\" +
                                                            sShortcut + ".lnk");
       }
       // Trgetpath points to the file or folder to which the shortcut points.
@@ -200,7 +200,7 @@ namespace TurboBrowser
       }
       else
       {
-        sFileName = toolStripStatusLabel1.Text + (String)"\\" +
+        sFileName = toolStripStatusLabel1.Text + "\\" +
                     dataGridView1.SelectedRows[0].Cells["File Name"].Value.ToString();
       }
       frmOpenWith frmnew = new frmOpenWith();
@@ -225,7 +225,7 @@ namespace TurboBrowser
        }
        else
        {
-         sFileName = toolStripStatusLabel2.Text + (String)"\\" +
+         sFileName = toolStripStatusLabel2.Text + "\\" +
                      dataGridView2.SelectedRows[0].Cells["File Name"].Value.ToString();
        }
        frmOpenWith frmnew = new frmOpenWith();
@@ -505,7 +505,7 @@ namespace TurboBrowser
       // Substring dropped the separator, so it is put back before the new name is appended.
       if (!sParentDir.EndsWith("\\"))
       {
-        sParentDir += (String)"\\";
+        sParentDir += "\\";
       }
       String sNewFolderName = sParentDir + sRnmdDir;
       try
@@ -782,7 +782,7 @@ namespace TurboBrowser
           }
           else
           {
-            sSourceFile = sFolder + (String)"\\" + sSourcefile;
+            sSourceFile = sFolder + "\\" + sSourcefile;
           }
           sw.WriteLine(sSourceFile);
         }
