@@ -600,14 +600,14 @@ namespace TurboBrowser
                                                   : fi.Extension + " {File}";
                                 }
 
-                                // 0x101 asks for the small icon. A file whose icon handle comes
+                                // The shell is asked for the small icon. A file whose icon handle comes
                                 // back zero is skipped: it is not added to Files1 and NumFiles is
                                 // not incremented.
                                 var hImgSmall = SHGetFileInfo(fileName,
                                                               0,
                                                               ref shinfo, (uint)Marshal.SizeOf(shinfo),
-                                                              0x100 /* SHGFI_ICON */ |
-                                                              0x1 /* SHGFI_SMALLICON */);
+                                                              SHGFI_ICON |
+                                                              SHGFI_SMALLICON);
 
 
                                 if (shinfo.hIcon != IntPtr.Zero)
