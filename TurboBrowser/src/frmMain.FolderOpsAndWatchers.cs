@@ -254,14 +254,14 @@ namespace TurboBrowser
 			// example, "D:\Data\Photos" into "E:\" gives "E:\Photos", and into "E:\Backup" gives
 			// "E:\Backup\Photos". For a drive root such as "C:\" the segment is empty, so files
 			// land in the lower folder itself.
-			string sA = toolStripStatusLabel1.Text;
-			string sB = sA.Substring(sA.LastIndexOf(@"\") + 1);
-			string sC = toolStripStatusLabel2.Text;
-			string sD = null;
-			if (sC.EndsWith(@"\") == true)
-				sD = sC + sB;
+			string sSourceFolder = toolStripStatusLabel1.Text;
+			string sFolderName = sSourceFolder.Substring(sSourceFolder.LastIndexOf(@"\") + 1);
+			string sTargetFolder = toolStripStatusLabel2.Text;
+			string sDestFolder = null;
+			if (sTargetFolder.EndsWith(@"\") == true)
+				sDestFolder = sTargetFolder + sFolderName;
 			else
-				sD = sC + @"\" + sB;
+				sDestFolder = sTargetFolder + @"\" + sFolderName;
 
 			System.Diagnostics.Stopwatch sw = new System.Diagnostics.Stopwatch();
 			// The watch starts before the overwrite prompt, so the reported time includes how long
@@ -284,9 +284,9 @@ namespace TurboBrowser
 					toolStripProgressBar2.Maximum = nNumFiles;
 					nFc = 0;
 					if (dr == DialogResult.Yes)
-						bNoDelete = !CopyDirectory(toolStripStatusLabel1.Text, sD, true, bRecursive);
+						bNoDelete = !CopyDirectory(toolStripStatusLabel1.Text, sDestFolder, true, bRecursive);
 					if (dr == DialogResult.No)
-						bNoDelete = !CopyDirectory(toolStripStatusLabel1.Text, sD, false, bRecursive);
+						bNoDelete = !CopyDirectory(toolStripStatusLabel1.Text, sDestFolder, false, bRecursive);
 
 					Flash(1);
 					nFc = 0;
@@ -395,14 +395,14 @@ namespace TurboBrowser
 
 			// The target is the upper pane folder plus the last segment of the lower path, built
 			// the same way as in CopyUpperFolderToLower.
-			string sA = toolStripStatusLabel2.Text;
-			string sB = sA.Substring(sA.LastIndexOf(@"\") + 1);
-			string sC = toolStripStatusLabel1.Text;
-			string sD = null;
-			if (sC.EndsWith(@"\") == true)
-				sD = sC + sB;
+			string sSourceFolder = toolStripStatusLabel2.Text;
+			string sFolderName = sSourceFolder.Substring(sSourceFolder.LastIndexOf(@"\") + 1);
+			string sTargetFolder = toolStripStatusLabel1.Text;
+			string sDestFolder = null;
+			if (sTargetFolder.EndsWith(@"\") == true)
+				sDestFolder = sTargetFolder + sFolderName;
 			else
-				sD = sC + @"\" + sB;
+				sDestFolder = sTargetFolder + @"\" + sFolderName;
 
 			System.Diagnostics.Stopwatch sw = new System.Diagnostics.Stopwatch();
 			if (bShowElapsedTime == true)
@@ -419,9 +419,9 @@ namespace TurboBrowser
 				toolStripProgressBar2.Maximum = nNumFiles;
 				nFc = 0;
 				if (dr == DialogResult.Yes)
-					bNoDelete = !CopyDirectory(toolStripStatusLabel2.Text, sD, true, bRecursive);
+					bNoDelete = !CopyDirectory(toolStripStatusLabel2.Text, sDestFolder, true, bRecursive);
 				if (dr == DialogResult.No)
-					bNoDelete = !CopyDirectory(toolStripStatusLabel2.Text, sD, false, bRecursive);
+					bNoDelete = !CopyDirectory(toolStripStatusLabel2.Text, sDestFolder, false, bRecursive);
 
 				try
 				{
