@@ -41,10 +41,10 @@ namespace TurboBrowser
 
             if (saveFileDialog1.ShowDialog() == DialogResult.OK)
             {
-                string startPath = Application.StartupPath + @"\zip_all_folders.bat";
+                string sBatchFile = Application.StartupPath + @"\zip_all_folders.bat";
 
                 Process cmd = new Process();
-                cmd.StartInfo.FileName = startPath;
+                cmd.StartInfo.FileName = sBatchFile;
                 // Both paths are quoted so spaces survive as single batch arguments, e.g.
                 // "C:\Out\Docs.zip" "C:\Data\Docs\*.*".
                 cmd.StartInfo.Arguments = '"' + saveFileDialog1.FileName + '"' + " " + '"' + toolStripStatusLabel2.Text + @"\*.*" + '"';
@@ -76,7 +76,7 @@ namespace TurboBrowser
                 }
                 catch (Exception ex)
                 {
-                    MessageBox.Show(ex.Message, startPath, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    MessageBox.Show(ex.Message, sBatchFile, MessageBoxButtons.OK, MessageBoxIcon.Error);
                     fwatcher1.EnableRaisingEvents = true;
                     fwatcher2.EnableRaisingEvents = true;
                     Cursor = Cursors.Default;
