@@ -762,27 +762,27 @@ namespace TurboBrowser
       String sListFile = "zipfiles.lst";
       String sSourceFile = null;
       String sTarget = null;
-      String sSourcefile = null;
+      String sSelFileName = null;
       using (FileStream fs = new FileStream(sListFile, FileMode.Create))
       {
         StreamWriter sw = new StreamWriter(fs);
         for (int iter = 0; iter < dgv.SelectedRows.Count; iter++)
         {
-          sSourcefile = dgv.SelectedRows[iter].Cells["File Name"].Value.ToString();
+          sSelFileName = dgv.SelectedRows[iter].Cells["File Name"].Value.ToString();
           // The default zip name comes from the last selected row that has a dot: "report.txt"
           // gives "report". If no row has a dot, sTarget stays null and the dialog opens with no
           // name.
-          if (sSourcefile.IndexOf(".") > -1)
+          if (sSelFileName.IndexOf(".") > -1)
           {
-            sTarget = sSourcefile.Substring(0, sSourcefile.LastIndexOf("."));
+            sTarget = sSelFileName.Substring(0, sSelFileName.LastIndexOf("."));
           }
           if (sFolder.EndsWith("\\"))
           {
-            sSourceFile = sFolder + sSourcefile;
+            sSourceFile = sFolder + sSelFileName;
           }
           else
           {
-            sSourceFile = sFolder + "\\" + sSourcefile;
+            sSourceFile = sFolder + "\\" + sSelFileName;
           }
           sw.WriteLine(sSourceFile);
         }
