@@ -233,15 +233,15 @@ namespace TurboBrowser
                         bCreateG2COnce = false;
                     }
 
-                    // nResult counts every path found, but the detailed branch skips entries that
+                    // nNumFilesInFolder counts every path found, but the detailed branch skips entries that
                     // are gone or have no icon. RowCount can therefore exceed Files2.Count, and
                     // CellValueNeeded leaves those extra rows blank.
-                    int nResult = fileEntries2.Length;
+                    int nNumFilesInFolder = fileEntries2.Length;
 
                     Show();
 
                     toolStripStatusLabel.Text = "BUSY: Building file list for " + sLowerPaneFolder
-                        + " [" + nResult.ToString("#,###") + " items] (Click progress bar to abort)";
+                        + " [" + nNumFilesInFolder.ToString("#,###") + " items] (Click progress bar to abort)";
                     Application.DoEvents();
                     toolStripProgressBar2.Visible = true;
                     toolStripProgressBar2.Maximum = fileEntries2.Length;
@@ -357,7 +357,7 @@ namespace TurboBrowser
                     {
                         // Setting RowCount makes the grid request cell values. If this fails, the
                         // program restarts.
-                        dataGridView2.RowCount = nResult;
+                        dataGridView2.RowCount = nNumFilesInFolder;
                     }
                     catch (Exception e)
                     {
@@ -369,7 +369,7 @@ namespace TurboBrowser
 
                     // The "#,##0" format prints 1234 as "1,234" and 0 as "0".
                     // The milliseconds are scaled to seconds, e.g. 1234 ms gives 1.234.
-                    toolStripStatusLabel.Text = nResult.ToString("#,##0") + " file(s) loaded in lower grid in "
+                    toolStripStatusLabel.Text = nNumFilesInFolder.ToString("#,##0") + " file(s) loaded in lower grid in "
                     + (.001 * sw.ElapsedMilliseconds) + " second(s)";
                 }
                 cboFileSpec2.Sorted = true;
